@@ -11,8 +11,8 @@ Partial Friend Class clsProcess
     Public Sub ExecuteStoredProcedure_TACC(ByVal Spname As String, ByVal param As List(Of GSTCustomerDetails), ByRef output As Dictionary(Of String, String), Optional ByVal commandTimeout As Integer = 30, Optional ByVal isstring As Boolean = False)
         Dim SQLCMD As SqlClient.SqlCommand
         Try
-            Dim cmd As Object = New SqlClient.SqlCommand
-            cmd.Connection = CommonVariable.SQLCONN
+            Dim cmd As Object = CommonVariable.SQLCONN.getCommand()
+            If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
             SQLCMD = New SqlClient.SqlCommand
             cmd.CommandType = CommandType.StoredProcedure
             cmd.CommandText = Spname

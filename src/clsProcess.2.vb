@@ -13,8 +13,9 @@ Partial Friend Class clsProcess
         Dim dt As New DataTable
         Dim serverstatus As String
         Dim message As String
-        ' These two queries run outside the Try blocks, so a failure here is not caught or logged
-        ' by the handlers below.
+        ' These queries run outside the Try blocks, so a failure here is not caught or logged by
+        ' the handlers below.
+        CommonVariable.DT_GetValues = CommonVariable.SQLCONN.GetDataTable("select * from Ta_settingslist ", Nothing)
         CommonVariable.DT_GetSMSActiveSts = CommonVariable.SQLCONN.GetDataTable("select TAS_ID  ,TAS_NAME  from Ta_settingslist where TAS_STATUS ='A'", Nothing)
         CommonVariable.DT_GetEMAILActiveSts = CommonVariable.SQLCONN.GetDataTable("select * from TA_EMail_Alerts where TEA_Active_sts='Y' ", Nothing)
         Try

@@ -32,19 +32,17 @@ Partial Friend Class clsProcess
                 If PRODUCTCODE = 1 Then
                     fetchDBName = getFetchDBname(DT.Rows(I)("AS_CMP_CODE"))
                 End If
-                If DT.Rows(I)("AS_ACD_ID") = 62 Then
+                If DT.Rows(I)("AS_ACD_ID") = 62 Or DT.Rows(I)("AS_ACD_ID") = 101 Then
                     SQLCONN.ExecuteQry("INSERT INTO TA_scheduler_lOG(ASL_AS_ID,ASL_TIME,ASL_DATE,ASL_STATUS,ASL_DETAIL) VALUES(" & _
                      DT.Rows(I)("AS_ID") & ",'" & Replace(DT.Rows(I)("as_time") & "", "'", "''") & "', '" & Format(Now.Date, "yyyy-MM-dd") & "' ,'P','' )", True, Nothing, 30000)
                     ' LogID is the log row just inserted, so the status update touches only this
                     ' run.
                     LogID = SQLCONN.GetValueFromTbl("SELECT IDENT_CURRENT('TA_scheduler_lOG')", True, Nothing, 30)
-                    OP = TenderwiseSummary()
-                    If InStr(UCase(OP), "ERROR_INFO") <> 0 Then
-                        SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_DETAIL = '" & Replace(Trim(Mid(OP, 1, 500)), "'", "''") & "' WHERE ASL_AS_ID = " & DT.Rows(I)("AS_ACH_ID"), True, Nothing, 30000)
-                    ElseIf InStr(UCase(OP), "<STATUS>C</STATUS>") <> 0 Then
-                        SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_STATUS = 'C' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
+                    If DT.Rows(I)("AS_ACD_ID") = 62 Then
+                        OP = TenderwiseSummary()
+                    Else
+                        OP = ProductWiseSales(DT.Rows(I)("AS_DATE"), DT.Rows(I)("AS_PERFORM") & "")
                     End If
-                ElseIf DT.Rows(I)("AS_ACD_ID") = "101" Then
                     If InStr(UCase(OP), "ERROR_INFO") <> 0 Then
                         SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_DETAIL = '" & Replace(Trim(Mid(OP, 1, 500)), "'", "''") & "' WHERE ASL_AS_ID = " & DT.Rows(I)("AS_ACH_ID"), True, Nothing, 30000)
                     ElseIf InStr(UCase(OP), "<STATUS>C</STATUS>") <> 0 Then

@@ -225,7 +225,7 @@ Partial Friend Class clsProcess
             Dim ValueString As String, response As String
             Dim url As String
             Dim exp As String
-            If SMSTYPEID("AMCREM") = 0 Then Exit Sub
+            If get_SMSTYPEID("AMCREM") = 0 Then Exit Sub
             dt = SQLCONN.GetDataTable("select mcm_cust_name,MCM_PHONE2,mih_item_name,mih_item_code,dbo.FormatDateTime(d.SAAD_asset_amc_validto,'YYYY-MM-DD') AS EXP_DATE from srv_asset_dtl a,med_customer_mast b,med_item_hdr c,SRV_Asset_AMC_Dtl d Where a.sad_customer_id = b.mcm_cust_code And a.sad_product_id = c.mih_item_code And a.SAD_asset_id = d.SAAD_asset_id and dbo.formatdatetime(d.SAAD_asset_amc_validto,'DD/MM/YYYY') = dbo.formatdatetime(DateAdd(Month,+ 1, getdate()),'DD/MM/YYYY')", Nothing)
             cmn_xd.XmlResolver = Nothing
             For I = 0 To dt.Rows.Count - 1
