@@ -50,7 +50,12 @@ Module OtherMethods
                 Process.Start(URL)
             End Try
         Else
-            Process.Start(URL)
+            Try
+                Process.Start(URL)
+            Catch ex As System.ComponentModel.Win32Exception
+                ' Mono finds no handler for an address itself; xdg-open is the desktop's opener.
+                Process.Start("xdg-open", """" & URL & """")
+            End Try
         End If
     End Sub
 End Module

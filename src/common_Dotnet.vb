@@ -142,7 +142,7 @@ Module common_connection
 
     Public Function readIniValue(ByVal iniPath As String, ByVal section As String, ByVal key As String) As String
         Dim returnedString As Text.StringBuilder
-        returnedString = New StringBuilder
+        returnedString = New StringBuilder(255)
 
         returnedString.Append(Space(255))
         Dim NSIZE As Object: NSIZE = returnedString.Capacity

@@ -70,7 +70,7 @@ Module modApplicationPropertyInit_dotNet
 
     Private Function readIniValue(ByVal iniPath As String, ByVal section As String, ByVal key As String) As String
         Dim objSize As Object
-        Dim objStr As System.Text.StringBuilder = New System.Text.StringBuilder
+        Dim objStr As System.Text.StringBuilder = New System.Text.StringBuilder(255)
         objStr.Append(Space(255))
         objSize = objStr.Capacity
         If key.ToUpper = "PASSWORD" Then key = "pwassword"
