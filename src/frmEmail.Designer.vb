@@ -1246,7 +1246,6 @@ Partial Class frmEmail
         '
         Me.Timepicker.CalendarFont = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Timepicker.CalendarForeColor = System.Drawing.Color.Transparent
-        Me.Timepicker.CalendarMonthBackground = System.Drawing.Color.Transparent
         Me.Timepicker.CalendarTitleBackColor = System.Drawing.Color.Transparent
         Me.Timepicker.CalendarTitleForeColor = System.Drawing.Color.Transparent
         Me.Timepicker.CalendarTrailingForeColor = System.Drawing.Color.Transparent
