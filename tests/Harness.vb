@@ -99,7 +99,7 @@ End Module
 ''' </summary>
 Friend Module Ui
     Friend ReadOnly Messages As New List(Of String)
-    Private ReadOnly answers As New Queue(Of Func(Of Form, Boolean))
+    Private ReadOnly answers As New List(Of Func(Of Form, Boolean))
     Private pump As Control
     Private WithEvents ticker As Windows.Forms.Timer
 
@@ -133,7 +133,7 @@ Friend Module Ui
     ''' <summary>Queues an answer: given an open form, it acts and returns True, or returns False to wait.</summary>
     Friend Sub Answer(ByVal handler As Func(Of Form, Boolean))
         SyncLock answers
-            answers.Enqueue(handler)
+            answers.Add(handler)
         End SyncLock
     End Sub
 
@@ -158,22 +158,28 @@ Friend Module Ui
     End Function
 
     Private Sub ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles ticker.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If Not f.Visible Then Continue For
+        Dim forms As Form() = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToArray()
+        For Each f As Form In forms
             If f.GetType().Name = "MessageBoxForm" AndAlso Not f.Tag Is "seen" Then
                 f.Tag = "seen"
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
             End If
-            Dim handler As Func(Of Form, Boolean) = Nothing
-            SyncLock answers
-                If answers.Count > 0 Then handler = answers.Peek()
-            End SyncLock
-            If handler IsNot Nothing AndAlso handler(f) Then
-                SyncLock answers
-                    answers.Dequeue()
-                End SyncLock
-                Return
-            End If
         Next
+        Dim handler As Func(Of Form, Boolean)
+        SyncLock answers
+            If answers.Count = 0 Then Return
+            handler = answers(0)
+            answers.RemoveAt(0)
+        End SyncLock
+        ' The answer acts outside the tick (a busy timer does not tick again), and leaves the queue
+        ' first, so the dialogs its action opens meet the next answer.
+        pump.BeginInvoke(Sub()
+                             For Each f As Form In forms
+                                 If Not f.IsDisposed AndAlso f.Visible AndAlso handler(f) Then Return
+                             Next
+                             SyncLock answers
+                                 answers.Insert(0, handler)
+                             End SyncLock
+                         End Sub)
     End Sub
 End Module

@@ -45,6 +45,7 @@ Public Class StartTests
         Registered()
         IO.File.Delete(Work & "/product/localdata.ini")
         IO.File.Copy(Root & "/src/localdata.ini", Work & "/product/localdata.ini")
+        Dim sent As Integer = Records("outlets").Length
         StartProgram()
         Assert.Equal("ACTIVE", CommonVariable.RunMode)
         Assert.Equal(1001, CommonVariable.CustId)
@@ -52,7 +53,146 @@ Public Class StartTests
         Assert.Equal(1, CInt(Value("select TAO_ACTIVE from TA_ORDERNO")))
         Assert.True(mainForm.tmrService.Enabled)
         ' The outlet details go to the server once, and the ini remembers it.
-        Assert.Single(Records("outlets"))
+        Assert.Equal(sent + 1, Records("outlets").Length)
         Assert.Contains("alertUserDetailsUpdateStatus=yes", IO.File.ReadAllText(Work & "/product/localdata.ini"))
+    End Sub
+
+    ''' <summary>The texts of the desktop alerts and other windows open now.</summary>
+    Friend Shared Function Screen() As String
+        Dim texts As New List(Of String)
+        Ui.Run(Sub()
+                   For Each f As Form In Application.OpenForms
+                       For Each c As Control In f.Controls
+                           texts.Add(c.Text)
+                       Next
+                   Next
+               End Sub)
+        Return String.Join(vbLf, texts)
+    End Function
+
+    ''' <summary>Answers the registration dialog: existing customer with this e-mail, or buy now.</summary>
+    Private Shared Sub AnswerRegistration(ByVal email As String)
+        Ui.Answer(Function(f)
+                      Dim reg As frmRegister = TryCast(f, frmRegister)
+                      If reg Is Nothing Then Return False
+                      If email Is Nothing Then
+                          reg.Rb_buynow.Checked = True
+                      Else
+                          reg.Rb_ExistingCust.Checked = True
+                          reg.txtUserName.Text = email
+                      End If
+                      reg.cmdLogin.PerformClick()
+                      Return True
+                  End Function)
+    End Sub
+
+    Private Shared Function RunKey() As Object
+        Return Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run").GetValue("RayMediTACC")
+    End Function
+
+    <Fact>
+    Public Sub J2_RegisterExistingCustomerStoresTheCredentials()
+        Exec("delete from TA_ORDERNO; delete from TA_SETTINGSLIST")
+        WriteAlertServer(Outlet(True))
+        AnswerRegistration("owner@sunrise.example")
+        Ui.AnswerMessage("Cancel")
+        StartProgram()
+        Assert.Equal("ACTIVENEW", CommonVariable.RunMode)
+        Dim row As DataRow = Table("select * from TA_ORDERNO").Rows(0)
+        Assert.Equal(1001, CInt(row!TAO_ORDERNO))
+        Assert.Equal("owner@sunrise.example", row!TAO_SG_USER_NAME)
+        Assert.Equal("pc1001", row!TAO_SG_PASSWORD)
+        Assert.Equal("BILLSAVE", Value("select TAS_NAME from TA_SETTINGSLIST"))
+        Assert.Contains("Do you want to upload masters", String.Join("", Ui.Messages))
+        Assert.EndsWith("RayMediTACC.exe", CStr(RunKey()))
+    End Sub
+
+    <Fact>
+    Public Sub J2_RegistrationRules()
+        ' Not purchased: the server answers initiated and the client waits in CHECK mode.
+        Exec("delete from TA_ORDERNO")
+        WriteAlertServer(Outlet(False))
+        AnswerRegistration("owner@sunrise.example")
+        Ui.AnswerMessage("OK")
+        StartProgram()
+        Assert.Equal("CHECK", CommonVariable.RunMode)
+        Assert.Equal("EXISTING", CommonVariable.checkmode)
+        Assert.Equal(0, CInt(Value("select count(*) from TA_ORDERNO")))
+        ' An empty e-mail shows the form again.
+        Ui.Run(Sub()
+                   Dim reg As New frmRegister
+                   reg.Show()
+                   reg.Rb_ExistingCust.Checked = True
+                   reg.txtUserName.Text = ""
+                   reg.cmdLogin.PerformClick()
+                   Assert.True(reg.Visible)
+                   reg.Close()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J3_BuyNowOpensTheStoreAndWaitsForThePurchase()
+        Exec("delete from TA_ORDERNO")
+        WriteAlertServer(Outlet(False))
+        AnswerRegistration(Nothing)
+        StartProgram()
+        Assert.Equal("CHECK", CommonVariable.RunMode)
+        Dim url As String = IO.File.ReadAllLines(Work & "/browser.log").Last()
+        Assert.Equal("http://127.0.0.1:18080/alert/register.php?idendity=" & CommonVariable.identity & "&eidendity=" &
+                     CommonVariable.Md5Obj.DigestStrToHexStr(CommonVariable.identity) & "&pfamily_code=604-05.0&buyproduct=alert", url.Trim(""""c))
+        ' The timer asks until the server reports the purchase.
+        Ui.Run(Sub() Assert.True(CommonVariable.clsprs.CheckVerification()))
+        Assert.Equal("CHECK", CommonVariable.RunMode)
+        WriteAlertServer(Outlet(True))
+        Ui.AnswerMessage("Cancel")
+        Ui.Run(Sub() CommonVariable.clsprs.CheckVerification())
+        Assert.Equal("ACTIVENEW", CommonVariable.RunMode)
+        Assert.Equal(1001, CInt(Value("select TAO_ORDERNO from TA_ORDERNO")))
+    End Sub
+
+    <Fact>
+    Public Sub J4_AutoProvisioningRegistersTheOutlet()
+        Exec("delete from TA_ORDERNO; insert into TA_ORDERNO (TAO_IS_AUTO,TAO_EMAIL_ID) values ('Y','owner@sunrise.example')")
+        WriteAlertServer(Outlet(True))
+        Ui.AnswerMessage("Cancel")
+        StartProgram()
+        Assert.Equal("ACTIVENEW", CommonVariable.RunMode)
+        Dim rows As DataTable = Table("select TAO_ORDERNO, TAO_IS_AUTO from TA_ORDERNO")
+        Assert.Equal(1, rows.Rows.Count)
+        Assert.Equal(1001, CInt(rows.Rows(0)!TAO_ORDERNO))
+        Assert.True(IsDBNull(rows.Rows(0)!TAO_IS_AUTO))
+    End Sub
+
+    <Fact>
+    Public Sub J12_SmsPackageWarnsAtStartAndShowsTheBalanceFromTheMenu()
+        Registered()
+        Dim near As String = Format(Now.AddDays(5), "yyyy-MM-dd")
+        WriteAlertServer(Outlet(True).Replace(Format(Now.AddDays(60), "yyyy-MM-dd"), near))
+        StartProgram()
+        Assert.Contains("Your validity period expires On " & Format(Now.AddDays(5), "dd/MMM/yyyy"), Screen())
+        Ui.Run(Sub() mainForm.mnuValidity.PerformClick())
+        Assert.Contains("Balance SMS count : 25" & vbCrLf & "Valid upto : " & near, Screen())
+    End Sub
+
+    <Fact>
+    Public Sub J13_PurgeAtStartMarksPendingAlertsDeleted()
+        Registered()
+        Exec("insert into ALERT_PRODUCT_NOTIFY (APN_MESSAGE,APN_STATUS) select 'x','P' from MED_ITEM_HDR a, MED_ITEM_HDR b, MED_ITEM_HDR c, MED_ITEM_HDR d")
+        Dim pending As Integer = CInt(Value("select count(*) from ALERT_PRODUCT_NOTIFY"))
+        Assert.True(pending >= 50)
+        Ui.AnswerMessage("Yes")
+        StartProgram()
+        Assert.Contains("You have (" & pending & ") pending SMSes", String.Join("", Ui.Messages))
+        Assert.Equal(pending, CInt(Value("select count(*) from ALERT_PRODUCT_NOTIFY where APN_STATUS='F' and APN_DELIVERY_DESC='deleted by user'")))
+    End Sub
+
+    <Fact>
+    Public Sub J16_StopAndStartServiceFromTheMenu()
+        Registered()
+        StartProgram()
+        Ui.Run(Sub() mainForm.mnuStop.PerformClick())
+        Assert.False(mainForm.tmrService.Enabled)
+        Ui.Run(Sub() mainForm.mnuStart.PerformClick())
+        Assert.True(mainForm.tmrService.Enabled)
     End Sub
 End Class
