@@ -280,15 +280,16 @@ Module AlertServer
         Return X("configchange", "status", If(V(o, "downloaded") = ConfigHash(o), "no", "yes"))
     End Function
 
-    ' Each request spends one unit; none is sent when the balance is 0 or the validity has passed.
-    ' The body is taken as sent (some callers send XML that does not parse).
+    ' Each SMS request spends one unit; none is sent when the balance is 0 or the validity has passed,
+    ' or when the request is not one an SMS can be made from (see SmsFault).
     Function Sms(q As Dictionary(Of String, String), body As String) As String
         Dim o As XmlNode = Nothing, err As String = Auth(q, "service_user_id", o)
-        Dim type As String = Regex.Match(body, "<type>(.*?)</type>").Groups(1).Value
-        Dim status As String = "error", msg As String = err
+        Dim type As String = "", status As String = "error", msg As String = err
         If err = "" Then
             status = "failed"
-            If Num(o, "smsbalance") <= 0 Then
+            msg = SmsFault(body, type)
+            If msg <> "" Then            ' refused as it is
+            ElseIf Num(o, "smsbalance") <= 0 Then
                 msg = "SMS balance is 0"
             ElseIf Not InDate(o, "smsvalidity") Then
                 msg = "SMS validity expired on " & V(o, "smsvalidity")
@@ -299,6 +300,21 @@ Module AlertServer
         End If
         Record("sms", Arg(q, "orderno"), type, status, body)
         Return If(status = "error", Fail(err), X("response", "status", status, "message", msg))
+    End Function
+
+    ' The SMS is made from the request's type and the key/value pairs of its entries
+    ' (<sms><type/><attributeValue><entry><key/><value/>...</entry>...</attributeValue></sms>):
+    ' "" when they can be read, else why not.
+    Function SmsFault(body As String, ByRef type As String) As String
+        Dim x As New XmlDocument
+        Try
+            x.LoadXml(body)
+        Catch ex As XmlException
+            Return "Not valid XML: " & ex.Message
+        End Try
+        type = V(x, "sms/type")
+        If type = "" OrElse x.SelectNodes("sms/attributeValue/entry/key[following-sibling::*[1][self::value]]").Count = 0 Then Return "No SMS type or values in the request"
+        Return ""
     End Function
 
     Function Master(q As Dictionary(Of String, String), name As String, body As String) As String
