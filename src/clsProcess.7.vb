@@ -237,7 +237,7 @@ Partial Friend Class clsProcess
                 ValueString += "<key>" & "CONTACT_TEL" & "</key>" & "<value>" & UCase(dt.Rows(I)("MCM_PHONE2")) & "</value>"
                 ValueString += "<key>" & "ITEM_NAME" & "</key>" & "<value>" & UCase(dt.Rows(I)("mih_item_name")) & "</value>"
                 ValueString += "<key>" & "DATE" & "</key>" & "<value>" & dt.Rows(I)("EXP_DATE") & "</value>"
-                payload = "<sms><type>51</type><attributeValue><entry>" & ValueString & "</value></entry></attributeValue></sms>"
+                payload = "<sms><type>51</type><attributeValue><entry>" & ValueString & "</entry></attributeValue></sms>"
                 url = TAserverPath & "/rest/trans/send/smsrequest?service_user_id=" & CustId & "&passcode=" & PassCode & "&orderno=" & OrdNo
                 response = WRequest(url, "POST", payload, "*/*")
                 If response.ToString().StartsWith("error") Then

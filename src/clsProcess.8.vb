@@ -259,7 +259,7 @@ Partial Friend Class clsProcess
             prodcodes = Mid(prodcodes, 1, Len(prodcodes) - 3)
             msg = ""
             msg = msg & "<key>VALUE</key><value>" & prodcodes & "</value>"
-            xmldoc = CType("<sms>" & "<type>" & "101" & "</type>" & "<attributeValue><entry>" & msg & "</value></entry></attributeValue></sms>", String)
+            xmldoc = CType("<sms>" & "<type>" & "101" & "</type>" & "<attributeValue><entry>" & msg & "</entry></attributeValue></sms>", String)
             urlpath = TAserverPath & "/rest/trans/send/smsrequest?service_user_id=" & CType(CustId, String) & "&passcode=" + PassCode + "&orderno=" + OrdNo
             If Not ((CustId = 0) Or (PassCode = "") Or (OrdNo = "")) Then
                 Dim statuss As String
@@ -385,7 +385,7 @@ Partial Friend Class clsProcess
                             dCustcontact = dCustcontact & "<key>AMOUNT</key><value>" & GetValue & "</value>"
                             dCustcontact = dCustcontact & "<key>DATE</key><value>" & GetDate.ToString("yyyy-MM-dd") & "</value>"
 
-                            xmldoc = "<sms>" & "<type>" & CType(get_SMSTYPEID("CUSTAPPREM"), String) & "</type>" & "<attributeValue><entry>" & dCustcontact & "</value></entry></attributeValue></sms>"
+                            xmldoc = "<sms>" & "<type>" & CType(get_SMSTYPEID("CUSTAPPREM"), String) & "</type>" & "<attributeValue><entry>" & dCustcontact & "</entry></attributeValue></sms>"
                             urlpath = TAserverPath & "/rest/trans/send/smsrequest?service_user_id=" & CType(CustId, String) & "&passcode=" + PassCode + "&orderno=" + OrdNo
                             If Not ((CustId = 0) Or (PassCode = "") Or (OrdNo = "")) Then
                                 Dim statuss As String
