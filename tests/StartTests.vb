@@ -45,6 +45,7 @@ Public Class StartTests
         Registered()
         IO.File.Delete(Work & "/product/localdata.ini")
         IO.File.Copy(Root & "/src/localdata.ini", Work & "/product/localdata.ini")
+        Dim sent As Integer = Records("outlets").Length
         StartProgram()
         Assert.Equal("ACTIVE", CommonVariable.RunMode)
         Assert.Equal(1001, CommonVariable.CustId)
@@ -52,7 +53,7 @@ Public Class StartTests
         Assert.Equal(1, CInt(Value("select TAO_ACTIVE from TA_ORDERNO")))
         Assert.True(mainForm.tmrService.Enabled)
         ' The outlet details go to the server once, and the ini remembers it.
-        Assert.Single(Records("outlets"))
+        Assert.Equal(sent + 1, Records("outlets").Length)
         Assert.Contains("alertUserDetailsUpdateStatus=yes", IO.File.ReadAllText(Work & "/product/localdata.ini"))
     End Sub
 End Class
