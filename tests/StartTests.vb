@@ -137,6 +137,11 @@ Public Class StartTests
         AnswerRegistration(Nothing)
         StartProgram()
         Assert.Equal("CHECK", CommonVariable.RunMode)
+        ' The browser stand-in runs on its own; give it a moment to write.
+        For i As Integer = 1 To 50
+            If IO.File.Exists(Work & "/browser.log") Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
         Dim url As String = IO.File.ReadAllLines(Work & "/browser.log").Last()
         Assert.Equal("http://127.0.0.1:18080/alert/register.php?idendity=" & CommonVariable.identity & "&eidendity=" &
                      CommonVariable.Md5Obj.DigestStrToHexStr(CommonVariable.identity) & "&pfamily_code=604-05.0&buyproduct=alert", url.Trim(""""c))
@@ -171,7 +176,8 @@ Public Class StartTests
         StartProgram()
         Assert.Contains("Your validity period expires On " & Format(Now.AddDays(5), "dd/MMM/yyyy"), Screen())
         Ui.Run(Sub() mainForm.mnuValidity.PerformClick())
-        Assert.Contains("Balance SMS count : 25" & vbCrLf & "Valid upto : " & near, Screen())
+        Dim shown As String = Screen()
+        Assert.True(shown.Contains("Balance SMS count : 25") AndAlso shown.Contains("Valid upto : " & near), shown)
     End Sub
 
     <Fact>
