@@ -22,14 +22,14 @@ Public Class frmLogin
                 SoftwareCode = 1
                 oLicDtls = SQLCONN.GetValueFromTbl("SELECT REPLACE(ISNULL(MSM_RAD_LIC_NO ,''),'-','') FROM MED_SHOP_MAST where MSM_DEFAULT = 1", True, Nothing, 30)
                 ProductLicNo = oLicDtls.Substring(0, 15)
-                ProductKey = oLicDtls.Substring(16)
+                ProductKey = oLicDtls.Substring(15)
             ElseIf CommonVariable.PRODUCT_NAME.ToUpper() = "RPOS6" Then
 
                 Dim oLicDtls As String
                 SoftwareCode = 2
                 oLicDtls = SQLCONN.GetValueFromTbl("SELECT REPLACE(ISNULL(MSM_RAD_LIC_NO ,''),'-','') FROM MED_SHOP_MAST where MSM_DEFAULT = 1", True, Nothing, 30)
                 ProductLicNo = oLicDtls.Substring(0, 15)
-                ProductKey = oLicDtls.Substring(16)
+                ProductKey = oLicDtls.Substring(15)
             Else
                 SoftwareCode = 3
             End If
@@ -63,10 +63,11 @@ Public Class frmLogin
 
 
         If isValidUser Then
-            Me.Dispose()
+            Me.Hide()
 
             Dim emailForm As New WindowsApplication1.frmEmail()
             emailForm.ShowDialog()
+            Me.Close()
             emailForm.Activate()
             emailForm = Nothing
 
