@@ -239,7 +239,7 @@ Partial Public Class frmEmail
 
     Private Sub cmdCose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCose.Click
 
-        Me.Dispose()
+        Me.Close()
 
     End Sub
 
@@ -337,10 +337,9 @@ Partial Public Class frmEmail
     Private Sub UGDATATAG_ClickCellButton(sender As Object, e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles UGDATATAG.ClickCellButton
 
         Try
-            ' Inserts at character index Rtb_selection_length, with a leading space: "Hi" at index
-            ' 2 plus tag NAME gives "Hi <<NAME>>". An index past the end of the text throws, and
-            ' the catch below logs it.
-            RTbox.Text = RTbox.Text.Insert(Rtb_selection_length, " <<" & e.Cell.Value & ">>")
+            ' Inserts at RTbox's caret, with a leading space: "Hi" with the caret at 2 plus tag
+            ' NAME gives "Hi <<NAME>>".
+            RTbox.Text = RTbox.Text.Insert(RTbox.SelectionStart, " <<" & e.Cell.Value & ">>")
         Catch ex As Exception
             WriteErrorLog(ex.Message, True, "frmEmail", "UGDATATAG_ClickCellButton")
         End Try

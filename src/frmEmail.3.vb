@@ -153,7 +153,7 @@ Partial Public Class frmEmail
         End With
     End Sub
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
     Private Sub cmdEmpMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEmpMap.Click
         Dim i As Integer
@@ -337,7 +337,7 @@ Partial Public Class frmEmail
 
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Me.Dispose()
+        Me.Close()
 
     End Sub
     Private Sub ugEnableAlert_InitializeLayout(sender As Object, e As InitializeLayoutEventArgs) Handles ugEnableAlert.InitializeLayout
@@ -369,11 +369,11 @@ Partial Public Class frmEmail
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Me.Dispose()
+        Me.Close()
 
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Me.Dispose()
+        Me.Close()
 
     End Sub
     Private Sub Button1_Click(sender As Object, e As EventArgs)
