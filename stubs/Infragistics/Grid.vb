@@ -162,8 +162,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 view.Columns.Clear()
                 Dim header = DisplayLayout.Override.HeaderAppearance
                 view.ColumnHeadersDefaultCellStyle.BackColor = If(header.BackColor.IsEmpty, SystemColors.Control, header.BackColor)
-                view.EditMode = If(DisplayLayout.Override.CellClickAction = CellClickAction.Edit,
-                    DataGridViewEditMode.EditOnEnter, DataGridViewEditMode.EditOnKeystrokeOrF2)
+                ' Mono starts editing the first row added in EditOnEnter mode, and the editor takes the focus.
+                view.EditMode = DataGridViewEditMode.EditProgrammatically
                 For Each col In DisplayLayout.Bands(0).Columns
                     view.Columns.Add(MakeViewColumn(col))
                 Next
@@ -172,9 +172,9 @@ Namespace Infragistics.Win.UltraWinGrid
                     view.Rows.Add(row.Cells.Select(Function(c) ViewValue(c)).ToArray())
                     ApplyRowHeight(row)
                 Next
-                ' Mono may start editing the first row while it is added, before its values are set.
-                view.CancelEdit()
                 view.CurrentCell = Nothing
+                view.EditMode = If(DisplayLayout.Override.CellClickAction = CellClickAction.Edit,
+                    DataGridViewEditMode.EditOnEnter, DataGridViewEditMode.EditOnKeystrokeOrF2)
             End Sub)
         End Sub
 
@@ -314,6 +314,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim text = Convert.ToString(shown)
                     value = If(text = "" AndAlso cell.Row.DataRow.Table.Columns(cell.Column.Key).DataType IsNot GetType(String), DBNull.Value, CObj(text))
             End Select
+            If Equals(cell.Row.DataRow(cell.Column.Key), If(value, DBNull.Value)) Then Return ' an edit left as it was
             cell.Row.DataRow(cell.Column.Key) = If(value, DBNull.Value)
             RaiseEvent CellChange(Me, New CellEventArgs(cell))
         End Sub
