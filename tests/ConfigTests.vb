@@ -106,7 +106,7 @@ Public Class ConfigTests
         Dim masters = Records("masters").Length
         Dim seen As New List(Of Boolean)
         Configure(Sub(em)
-                      Dim texts = {"Event configurations downloaded", "Scheduler configurations downloaded", "Masters uploaded", "Masters uploaded", "Balance SMS count : 25"}
+                      Dim texts = {"Event configurations downloaded", "Scheduler configurations downloaded", "Masters uploaded", "Masters uploaded", "Balance SMS count : " & AlertServerData().<outlet>.<smsbalance>.Value}
                       For r = 0 To 4
                           ClickCell(em.UGSMS, r, 1)
                           seen.Add(Alerted(texts(r)))
@@ -153,6 +153,7 @@ Public Class ConfigTests
                       OK(em.cmdEmpMap)
                       ' Templates: a tag at the caret, the signature.
                       em.Email.SelectedTab = em.Email.Tabs(3)
+                      em.cmbEmailAlert.SelectedIndex = em.cmbEmailAlert.Items.Cast(Of ValueDescriptionPair)().ToList().FindIndex(Function(p) CInt(p.Value) = 6)
                       em.RTbox.Text = "Dear , thanks."
                       em.RTbox.SelectionStart = 5
                       ClickCell(em.UGDATATAG, em.UGDATATAG.Rows.Select(Function(r) r.Cells(1).Text).ToList().IndexOf("CUSTOMERNAME"), 1)
@@ -168,7 +169,7 @@ Public Class ConfigTests
         Assert.Equal("cashier@sunrise-pharmacy.example", Value("select REM_EMAIL from RSM_EMPLOYEE_MASTER where REM_EMP_ID=3"))
         Assert.Equal(3, CInt(Value("select TEE_ALERT_ID from TA_EMP_EMAILALERT where TEE_EMP_ID=3")))
         Assert.Equal("Dear  <<CUSTOMERNAME>>, thanks.", template)
-        Assert.Equal(template, Value("select TEA_CONTENT from TA_EMAIL_ALERTS where TEA_ALERT_ID=1"))
+        Assert.Equal(template, Value("select TEA_CONTENT from TA_EMAIL_ALERTS where TEA_ALERT_ID=6"))
         Assert.Equal("Regards, Sunrise", Value("select TAS_EMAIL_SIGN from TA_ACTIVE_STS"))
     End Sub
 
