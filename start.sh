@@ -25,4 +25,7 @@ for i in $(seq 1 60); do
   grep -q listening "$demo/sqlserver.log" && grep -q listening "$demo/alertserver.log" && break
   sleep 0.5
 done
-cd "$bin" && mono RayMediTACC.exe "$@"
+# Windows names the process after RayMediTACC.exe, and Main counts the copies running under that
+# name: the program runs under a copy of mono that bears it.
+[ -x "$demo/RayMediTACC" ] || cp "$(readlink -f "$(command -v mono)")" "$demo/RayMediTACC"
+cd "$bin" && "$demo/RayMediTACC" RayMediTACC.exe "$@"
