@@ -1,7 +1,7 @@
 Public Class frmRegister
     Private clsprs As New clsProcess
     ''' <summary>
-    ''' Only the CHECK and ACTIVENEW modes, which registration sets before disposing, just dispose
+    ''' Only the CHECK and ACTIVENEW modes, which registration sets before closing, just dispose
     ''' the form. Any other mode ends the whole process with End.
     ''' </summary>
     Private Sub frmRegister_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -42,10 +42,11 @@ Public Class frmRegister
                 ' This opens the purchase page with the shop's identity values and fixed product
                 ' parameters. Nothing is sent to the alert server on this path.
                 NavigateWebURL(CommonVariable.StorePath & "/alert/register.php?idendity=" & CommonVariable.identity & "&eidendity=" & CommonVariable.eidentity & "&pfamily_code=604-05.0&buyproduct=alert", "default")
-                ' RunMode is set before Dispose so that FormClosed keeps the application alive.
+                ' RunMode is set before Close so that FormClosed keeps the application alive. Close
+                ' ends the dialog's loop: under Mono, a Dispose inside it leaves the main window disabled.
                 CommonVariable.RunMode = "CHECK"
                 CommonVariable.checkmode = "NEW"
-                Me.Dispose()
+                Me.Close()
             ElseIf Rb_ExistingCust.Checked = True Then
                 Me.cmdLogin.Enabled = False
                 CommonVariable.OrdNo = CommonVariable.OrdNo
@@ -106,7 +107,7 @@ Public Class frmRegister
                     OtherMethods.showAlert("Registration process completed.")
                     AddToStartUp()
                     clsprs.Update_existing_customer_details()
-                    Me.Dispose()
+                    Me.Close()
                     lblSts.Text = ""
                 ElseIf clsprs.getXMLValue("status") = "initiated" Then
                     Dim msgStr As String = clsprs.getXMLValue("message")
@@ -117,7 +118,7 @@ Public Class frmRegister
                     Me.Hide()
 
                     AddToStartUp()
-                    Me.Dispose()
+                    Me.Close()
                     lblSts.Text = ""
 
                     clsprs.Update_existing_customer_details()

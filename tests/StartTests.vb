@@ -98,6 +98,8 @@ Public Class StartTests
         Ui.AnswerMessage("Cancel")
         StartProgram()
         Assert.Equal("ACTIVENEW", CommonVariable.RunMode)
+        ' The menu answers once the dialog has gone.
+        Assert.True(mainForm.Enabled)
         Dim row As DataRow = Table("select * from TA_ORDERNO").Rows(0)
         Assert.Equal(1001, CInt(row!TAO_ORDERNO))
         Assert.Equal("owner@sunrise.example", row!TAO_SG_USER_NAME)
@@ -117,6 +119,7 @@ Public Class StartTests
         StartProgram()
         Assert.Equal("CHECK", CommonVariable.RunMode)
         Assert.Equal("EXISTING", CommonVariable.checkmode)
+        Assert.True(mainForm.Enabled, "after initiated")
         Assert.Equal(0, CInt(Value("select count(*) from TA_ORDERNO")))
         ' An empty e-mail shows the form again.
         Ui.Run(Sub()
@@ -137,6 +140,7 @@ Public Class StartTests
         AnswerRegistration(Nothing)
         StartProgram()
         Assert.Equal("CHECK", CommonVariable.RunMode)
+        Assert.True(mainForm.Enabled, "after buy now")
         ' The browser stand-in runs on its own; give it a moment to write.
         For i As Integer = 1 To 50
             If IO.File.Exists(Work & "/browser.log") Then Exit For
@@ -162,6 +166,8 @@ Public Class StartTests
         Ui.AnswerMessage("Cancel")
         StartProgram()
         Assert.Equal("ACTIVENEW", CommonVariable.RunMode)
+        ' The menu answers once the dialog has gone.
+        Assert.True(mainForm.Enabled)
         Dim rows As DataTable = Table("select TAO_ORDERNO, TAO_IS_AUTO from TA_ORDERNO")
         Assert.Equal(1, rows.Rows.Count)
         Assert.Equal(1001, CInt(rows.Rows(0)!TAO_ORDERNO))
