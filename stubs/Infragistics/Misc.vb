@@ -79,6 +79,9 @@ Namespace Infragistics.Win.Misc
             If AutoClose <> DefaultableBoolean.False AndAlso AutoCloseDelay > 0 Then
                 Dim timer As New Timer With {.Interval = AutoCloseDelay}
                 AddHandler timer.Tick, Sub()
+                                           ' Mono disables the other windows while a dialog is open, and
+                                           ' a disabled window does not close: it waits for the next tick.
+                                           If Not win.Enabled Then Return
                                            timer.Dispose()
                                            win.Close()
                                        End Sub
