@@ -45,8 +45,8 @@ Public Class ProcessTests
     End Function
 
     ''' <summary>Starts the program as start.sh does: a process named RayMediTACC, in the program's folder.</summary>
-    Private Shared Function Launch() As Process
-        Dim p As Process = Process.Start(New ProcessStartInfo(Host, "RayMediTACC.exe") With {.WorkingDirectory = Root & "/src/bin/Debug/net48", .UseShellExecute = False})
+    Private Shared Function Launch(Optional ByVal argument As String = "") As Process
+        Dim p As Process = Process.Start(New ProcessStartInfo(Host, "RayMediTACC.exe " & argument) With {.WorkingDirectory = Root & "/src/bin/Debug/net48", .UseShellExecute = False})
         children.Add(p)
         Return p
     End Function
@@ -70,6 +70,22 @@ Public Class ProcessTests
         Dim first As Process = Program()
         Try
             Assert.True(Launch().WaitForExit(60000))
+            Assert.False(first.HasExited)
+        Finally
+            first.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J1_NewUpdateRunsBesideARunningCopyUntilItsExit()
+        Dim first As Process = Program()
+        Try
+            Dim before As String() = Windows()
+            Dim updated As Process = Launch("NEWUPDATE")
+            mainWindow = NewWindow(before)
+            ' After its window closes, Main goes on to the copy check, which ends it.
+            Menu(8)
+            Assert.True(updated.WaitForExit(30000))
             Assert.False(first.HasExited)
         Finally
             first.Kill()
