@@ -37,7 +37,6 @@ Partial Public Class frmEmail
     ''' </summary>
     Dim row As Integer = 0
     Dim chkflag As Boolean = False
-    Dim Rtb_selection_length As Integer
     Dim ItemSelected As Integer
     Dim DECompanyId As Integer = 0
     Dim Empid As Integer

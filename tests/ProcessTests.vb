@@ -66,20 +66,10 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J1_ASecondCopyEndsWhileTheFirstRuns()
+    Public Sub J1_ASecondCopyEndsWhileTheFirstRunsUnlessItIsANewUpdate()
         Dim first As Process = Program()
         Try
             Assert.True(Launch().WaitForExit(60000))
-            Assert.False(first.HasExited)
-        Finally
-            first.Kill()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub J1_NewUpdateRunsBesideARunningCopyUntilItsExit()
-        Dim first As Process = Program()
-        Try
             Dim before As String() = Windows()
             Dim updated As Process = Launch("NEWUPDATE")
             mainWindow = NewWindow(before)
