@@ -47,6 +47,11 @@ Public Class ServiceTests
             "</perform><type>" & type & "</type><triggerTime>" & time & "</triggerTime></trigger>"
     End Function
 
+    ''' <summary>A time of day that has passed today, as HH:mm: a minute ago (00:00 in the day's first minute).</summary>
+    Friend Shared Function MinuteAgo() As String
+        Return Format(If(Now.Hour = 0 AndAlso Now.Minute = 0, Today, Now.AddMinutes(-1)), "HH:mm")
+    End Function
+
     Friend Shared Function Customers(ByVal first As Integer, ByVal count As Integer) As String
         Return "insert into MED_CUSTOMER_MAST (MCM_CUST_CODE,MCM_CUST_NAME,MCM_PHONE2) values " &
             String.Join(",", Enumerable.Range(first, count).Select(Function(i) "(" & i & ",'Customer " & i & "','9" & i & "')"))
@@ -125,7 +130,8 @@ Public Class ServiceTests
         IO.File.WriteAllText(Work & "/ledger.xml", "<ledger><entry date=""today"" kind=""R"" amount=""100""/><entry date=""today"" kind=""R"" amount=""23.456""/>" &
                              "<party code=""P1"" name=""Ann &amp; Co"" phone=""98765"" overdue=""150""/><party code=""P2"" name=""Ben"" phone=""0"" overdue=""75""/></ledger>")
         Environment.SetEnvironmentVariable("ACCOUNTS_LEDGER", Work & "/ledger.xml")
-        StartService(Trg(30, "DAILY", "1") & Trg(5004, "DAILY", "1") & Trg(60, "DAILY", "1") & Trg(62, "DAILY", "1") & Trg(101, "DAILY", "101:102"))
+        Dim at As String = MinuteAgo().Replace(":", ".")
+        StartService(Trg(30, "DAILY", "1", at) & Trg(5004, "DAILY", "1", at) & Trg(60, "DAILY", "1", at) & Trg(62, "DAILY", "1", at) & Trg(101, "DAILY", "101:102", at))
         Dim n As Integer = Records("sms").Length
         Ui.Run(Sub() CommonVariable.clsprs.SchedulerTrigger())
         Dim sent As String() = Since("sms", n).Select(Function(r) r(1) & " " & r(2)).ToArray()
@@ -142,8 +148,8 @@ Public Class ServiceTests
     <Fact>
     Public Sub J8_ReportMailIsQueuedForTheEmployee()
         StartService(sql:="update TA_ACTIVE_STS set TAS_EMAIL_STS=1, TAS_REP_MAIL_CONTENT='Dear <<EMPLOYEE>>, the <<REPORT>> report is attached.'; " &
-                   "insert into TA_REP_SCHEDULER (TRS_REPID,TRS_EMPID,TRS_TYPE,TRS_DATE,TRS_TIME,TRS_STATUS,TRS_REPORTNAME,TRS_COMPID) values (1001,2,'DAILY','','00:00',1,'Sales Report',1); " &
-                   "insert into TA_REP_SCH_TIME select TRS_ID,'00:00' from TA_REP_SCHEDULER")
+                   "insert into TA_REP_SCHEDULER (TRS_REPID,TRS_EMPID,TRS_TYPE,TRS_DATE,TRS_TIME,TRS_STATUS,TRS_REPORTNAME,TRS_COMPID) values (1001,2,'DAILY','','" & MinuteAgo() & "',1,'Sales Report',1); " &
+                   "insert into TA_REP_SCH_TIME select TRS_ID,TRS_TIME from TA_REP_SCHEDULER")
         Ui.Run(Sub() CommonVariable.clsprs.ScheduledReport())
         Assert.Equal("P", Value("select TRS_STATUS from TA_REP_SCHEDULER_LOG"))
         Assert.Equal("RPOS7 - SALES REPORT:Dear Manager, the SALES REPORT report is attached.:manager@sunrise-pharmacy.example:1:1001:RPOS7",

@@ -247,8 +247,9 @@ Partial Public Class Engine
         Public Plus As New List(Of Integer), Str As Boolean
     End Class
 
-    ' The + tokens that join strings: those in an expression run holding a string literal or a
-    ' string function's result (T-SQL decides by the operands' types).
+    ' The + tokens that join strings: those in an expression run holding a string literal, a
+    ' string function's result or a CAST / CONVERT to a character type (T-SQL decides by the
+    ' operands' types); a string function inside a numeric CAST leaves the + arithmetic.
     Private Shared Function ConcatPluses(tk As List(Of Tok)) As HashSet(Of Integer)
         Dim res As New HashSet(Of Integer), st As New Stack(Of Seg), opens As New Stack(Of Integer)
         Dim done As Action(Of Seg) = Sub(s) If s.Str Then res.UnionWith(s.Plus)
@@ -261,7 +262,7 @@ Partial Public Class Engine
                 done(st.Pop())
                 Dim o = opens.Pop(), fn = If(o > 0, tk(o - 1), Nothing)
                 If fn IsNot Nothing AndAlso (fn.IsW(StrFuncs) OrElse (fn.IsW("convert", "cast") AndAlso
-                    tk.Skip(o + 1).Take(i - o - 1).Any(Function(x) x.Kind = "w"c AndAlso x.Text.ToLowerInvariant().Contains("char")))) Then st.Peek().Str = True
+                    CastType(tk, o, i).ToLowerInvariant().Contains("char"))) Then st.Peek().Str = True
             ElseIf t.Kind = "s"c Then
                 st.Peek().Str = True
             ElseIf t.IsO("+") Then
@@ -272,6 +273,14 @@ Partial Public Class Engine
         Next
         While st.Count > 0 : done(st.Pop()) : End While
         Return res
+    End Function
+
+    ' The target type of CONVERT(type, value) or CAST(value AS type), whose brackets are open .. close.
+    Private Shared Function CastType(tk As List(Of Tok), open As Integer, close As Integer) As String
+        If tk(open - 1).IsW("convert") Then Return Span(tk, open + 1, FindTop(tk, open + 1, close - 1, ",") - 1)
+        Dim asAt = FindTop(tk, open + 1, close - 1, "as")
+        If asAt < 0 Then Throw New SqlFault("Incorrect syntax near 'cast'.", 102)
+        Return Span(tk, asAt + 1, close - 1)
     End Function
 
     ' ---- dates ----
