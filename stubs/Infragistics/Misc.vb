@@ -1,5 +1,6 @@
 ' Stand-in for the Infragistics desktop alert (namespace Infragistics.Win.Misc): Show opens a small
-' top-most window with a coloured caption area and the text, at the bottom right of the screen;
+' top-most window with a coloured caption area and the text, at the bottom right of the screen,
+' without taking the focus from the window in use;
 ' windows open at the same time are stacked upwards. AutoClose with a positive AutoCloseDelay closes
 ' it after that many milliseconds; otherwise it stays until the user clicks its close mark.
 Imports System.Drawing
@@ -88,7 +89,10 @@ Namespace Infragistics.Win.Misc
                 AddHandler win.FormClosed, Sub() timer.Dispose()
                 timer.Start()
             End If
+            ' A notification leaves the focus with the window in use: Show focuses only an enabled window.
+            win.Enabled = False
             win.Show()
+            win.Enabled = True
         End Sub
 
         Private Shared Function FirstSize(ParamArray sizes As Single()) As Single
