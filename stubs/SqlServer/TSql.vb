@@ -205,15 +205,12 @@ Partial Public Class Engine
                             sb.Append(", ")
                         End If
                     Case "convert"
-                        Dim comma = FindTop(tk, i + 2, close - 1, ",")
-                        Dim typ = Span(tk, i + 2, comma - 1)
-                        sb.Append("CAST(tsql('convert', " & Lit(typ)) : fr.Suffix = " AS " & Affinity(typ) & ")" : skip = comma - i
+                        Dim typ = CastType(tk, i + 1, close)
+                        sb.Append("CAST(tsql('convert', " & Lit(typ)) : fr.Suffix = " AS " & Affinity(typ) & ")" : skip = FindTop(tk, i + 2, close - 1, ",") - i
                     Case "cast"
-                        Dim asAt = FindTop(tk, i + 2, close - 1, "as")
-                        If asAt < 0 Then Throw New SqlFault("Incorrect syntax near 'cast'.", 102)
-                        Dim typ = Span(tk, asAt + 1, close - 1)
+                        Dim typ = CastType(tk, i + 1, close)
                         sb.Append("CAST(tsql('convert', " & Lit(typ) & ", ") : fr.Suffix = " AS " & Affinity(typ) & ")"
-                        fr.SkipAt = asAt : fr.SkipTo = close
+                        fr.SkipAt = FindTop(tk, i + 2, close - 1, "as") : fr.SkipTo = close
                     Case Else : sb.Append(NameSql(t) & "(")
                 End Select
                 st.Push(fr) : i += skip : Continue While
