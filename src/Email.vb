@@ -127,11 +127,11 @@ Partial Public Class frmEmail
             If e.Cell.Row.Index = 0 Then
                 UGSMS.Rows(e.Cell.Row.Index).Cells(1).Value = "Downloading..."
                 e.Cell.Appearance.ForeColor = Color.Gray
-                UGSMS.Rows(e.Cell.Row.Index).Cells(1).Value = "Download Now"
                 ' The cell is turned grey and DoEvents lets that paint before the long call blocks
                 ' the UI thread. If the call throws, the catch only logs, so the cell stays grey.
                 Application.DoEvents()
                 clsprs.downloadsetting(CustId, False, "C", False, Nothing, True)
+                UGSMS.Rows(e.Cell.Row.Index).Cells(1).Value = "Download Now"
                 e.Cell.Appearance.ForeColor = Color.Black
             ElseIf e.Cell.Row.Index = 1 Then
                 e.Cell.Appearance.ForeColor = Color.Gray

@@ -23,13 +23,13 @@ Public Module Main
         ' means no other copy is running.
         Dim prs() As Process = Process.GetProcessesByName("RayMediTACC")
         CommonVariable.cmdlinearg = Environment.GetCommandLineArgs()
-        ' After the NEWUPDATE run returns, execution still continues into the instance check
-        ' below.
+        ' A NEWUPDATE run skips the instance check and ends when its window closes.
         If CommonVariable.cmdlinearg.Length = 2 Then
             If UCase(CommonVariable.cmdlinearg(1)) = "NEWUPDATE" Then
                 Application.EnableVisualStyles()
                 CommonVariable.runfrm = New WindowsApplication1.RunTimeFrm
                 Application.Run(CommonVariable.runfrm)
+                Exit Sub
             End If
         End If
 
@@ -51,6 +51,7 @@ Public Module Main
             Dim regKey As Microsoft.Win32.RegistryKey
             regKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             regKey.SetValue("RayMediTACC", CommonVariable.STR_MYAPP_PATH & "\RayMediTACC.exe")
+            regKey.Close()
         Catch ex As Exception
             ErrorHandler.WriteErrorLog(ex.Message, False, "clsProcess", "AddToStartUp", False, "")
         End Try

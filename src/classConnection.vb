@@ -89,8 +89,14 @@ ByVal lpExitCode As Long) As Long
             End If
         Catch ex As SqlClient.SqlException
             WriteErrorLog(ex.Message & vbCrLf & "Query : " & strQry, True, "ModCommon", "ExecuteQry", True)
+            ' As in GetValueFromTbl: inside a transaction the error goes to the caller, who rolls
+            ' back; otherwise the connection is closed.
+            If trans IsNot Nothing Then Throw
+            SQLCONN.Close()
         Catch ex As Exception
             WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", True)
+            If trans IsNot Nothing Then Throw
+            SQLCONN.Close()
         End Try
     End Sub
     Friend Sub ExecuteQryUHE(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True)
@@ -110,10 +116,10 @@ ByVal lpExitCode As Long) As Long
             End If
         Catch ex As Exception
             ' The connection is closed on any error, including one raised inside a caller's open
-            ' work.
+            ' work, and the error goes on to the caller.
             SQLCONN.Close()
             WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", True)
-
+            Throw
         End Try
     End Sub
     'Returns the whole dataview as bound to the datagridview in the form.
@@ -159,7 +165,7 @@ ByVal lpExitCode As Long) As Long
     End Function
 
     'Get the whole datatable of the selected query.
-    Friend Function GetDataTable(ByVal strQry As String, Optional ByVal trans As Object = Nothing) As DataTable
+    Friend Function GetDataTable(ByVal strQry As String, Optional ByVal trans As Object = Nothing, Optional ByVal params As Dictionary(Of String, Object) = Nothing) As DataTable
         Dim dtData As DataTable
         Dim da As Object = Nothing
         Dim oDBCmd As Object
@@ -178,6 +184,12 @@ ByVal lpExitCode As Long) As Long
             End If
             ' Passing Nothing leaves the command outside any transaction.
             oDBCmd.transaction = trans
+            ' The values the query names as @name go in as parameters, never as SQL text.
+            If params IsNot Nothing Then
+                For Each p As KeyValuePair(Of String, Object) In params
+                    oDBCmd.Parameters.AddWithValue(p.Key, p.Value)
+                Next
+            End If
             dtData = New DataTable
             da.SelectCommand = oDBCmd
             da.Fill(dtData)
@@ -197,7 +209,7 @@ ByVal lpExitCode As Long) As Long
             End If
             Dim cmdSp
             If fndecript(getLocalData("sqltype", "LOCAL"), "<decryption-key>").ToString.ToLower = "localdb" Then
-                cmdSp = New OleDb.OleDbCommand(SQLCONN)
+                cmdSp = New OleDb.OleDbCommand(Spname, SQLCONN)
             Else
                 cmdSp = New SqlClient.SqlCommand
 
@@ -211,12 +223,16 @@ ByVal lpExitCode As Long) As Long
             ' are what the caller sees.
             outputDict = output
             For Each inparam As KeyValuePair(Of String, String) In param
-                cmdSp.Parameters.Add(inparam.Key, SqlDbType.Int).value = inparam.Value
+                cmdSp.Parameters.AddWithValue(inparam.Key, inparam.Value)
             Next
-            Dim output_param As SqlClient.SqlParameter
+            Dim output_param As Common.DbParameter
 
+            ' The command makes its own parameters, so they fit OLE DB as well as SqlClient.
             For Each outparam As KeyValuePair(Of String, String) In output
-                output_param = New SqlClient.SqlParameter(outparam.Key, SqlDbType.NVarChar, 200)
+                output_param = cmdSp.CreateParameter()
+                output_param.ParameterName = outparam.Key
+                output_param.DbType = DbType.String
+                output_param.Size = 200
                 output_param.Direction = ParameterDirection.Output
                 cmdSp.Parameters.Add(output_param)
             Next
@@ -229,7 +245,7 @@ ByVal lpExitCode As Long) As Long
             Dim i As String
             For Each i In parametres
 
-                output(i) = cmdSp.Parameters.Item(cmdSp.Parameters.Count - 1).Value.ToString
+                output(i) = cmdSp.Parameters.Item(i).Value.ToString
             Next
         Catch ex As SqlClient.SqlException
             WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteStoredProcedure")

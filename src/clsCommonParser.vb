@@ -10,6 +10,7 @@ Public Class clsCommonparser
     Dim aconf As Integer
     Dim Qry, Clsvalue As String
     Dim parmqvalue As String
+    Dim parmValues As Dictionary(Of String, Object)
     Dim parm1 As String
     Dim parm2 As String
     Dim parm3 As String
@@ -109,13 +110,13 @@ Public Class clsCommonparser
 
         Try
             If PRODUCTCODE = 5 Then
-                strSql = "SELECT MIH_ITEM_CODE ,MIH_ITEM_TOT_STOCK,ISNULL(MIH_ITEM_MIN_QTY,0),ISNULL(MIH_ITEM_MAX_QTY,0) FROM MED_ITEM_HDR WHERE MIH_ITEM_CODE IN(select mbd_item_code from med_bill_dtl where mbd_bill_no in(" & seqno & ") group by mbd_item_code) "
+                strSql = "SELECT MIH_ITEM_CODE ,MIH_ITEM_TOT_STOCK,ISNULL(MIH_ITEM_MIN_QTY,0),ISNULL(MIH_ITEM_MAX_QTY,0) FROM MED_ITEM_HDR WHERE MIH_ITEM_CODE IN(select mbd_item_code from med_bill_dtl where mbd_bill_no in(@seqno) group by mbd_item_code) "
             ElseIf PRODUCTCODE = 3 Then
-                strSql = "SELECT MIH_ITEM_CODE ,MIH_ITEM_TOT_STOCK,ISNULL(MIH_ITEM_MIN_QTY,0),ISNULL(MIH_ITEM_MAX_QTY,0) FROM MED_ITEM_HDR WHERE MIH_ITEM_CODE IN(select mbd_item_code from med_bill_dtl where mbd_bill_no in(" & seqno & ") group by mbd_item_code) "
+                strSql = "SELECT MIH_ITEM_CODE ,MIH_ITEM_TOT_STOCK,ISNULL(MIH_ITEM_MIN_QTY,0),ISNULL(MIH_ITEM_MAX_QTY,0) FROM MED_ITEM_HDR WHERE MIH_ITEM_CODE IN(select mbd_item_code from med_bill_dtl where mbd_bill_no in(@seqno) group by mbd_item_code) "
             ElseIf PRODUCTCODE = 1 Then
-                strSql = "select a.pcode,Sum(Qty+Fqty) as Stock,a.mqty MinQty,A.MaxQty MaxQty from " & fetchDBName & "..Product Product  with (nolock)," & fetchDBName & "..Promas  a with (nolock) where product.pcode =(Select pcode from " & fetchDBName & "..sales where itype='S' and Seqno=" & seqno & " group by pcode) and a.pcode=(Select pcode from " & fetchDBName & "..sales where itype='S' and Seqno=" & seqno & " group by pcode) group by a.pcode,a.mqty ,A.MaxQty"
+                strSql = "select a.pcode,Sum(Qty+Fqty) as Stock,a.mqty MinQty,A.MaxQty MaxQty from " & fetchDBName & "..Product Product  with (nolock)," & fetchDBName & "..Promas  a with (nolock) where product.pcode =(Select pcode from " & fetchDBName & "..sales where itype='S' and Seqno=@seqno group by pcode) and a.pcode=(Select pcode from " & fetchDBName & "..sales where itype='S' and Seqno=@seqno group by pcode) group by a.pcode,a.mqty ,A.MaxQty"
             End If
-            ds1 = SQLCONN.GetDataTable(strSql, Nothing)
+            ds1 = SQLCONN.GetDataTable(strSql, Nothing, New Dictionary(Of String, Object) From {{"@seqno", seqno}})
             For i = 0 To ds1.Rows.Count - 1
                 Stock = CDbl(ds1.Rows(i).Item(1))
                 minstock = CDbl(ds1.Rows(i).Item(2))
@@ -159,13 +160,13 @@ Public Class clsCommonparser
         Dim i As Integer
         Try
             If PRODUCTCODE = 5 Then
-                strSql = "select mcm_cust_code from med_bill_hdr inner join med_customer_mast on mbh_Bill_cust_code=mcm_cust_code where mbh_bill_no in(" & seqno & ") and MCM_ALLOW_LOYALTY=1"
+                strSql = "select mcm_cust_code from med_bill_hdr inner join med_customer_mast on mbh_Bill_cust_code=mcm_cust_code where mbh_bill_no in(@seqno) and MCM_ALLOW_LOYALTY=1"
             ElseIf PRODUCTCODE = 3 Then
-                strSql = "select mcm_cust_code from med_bill_hdr inner join med_customer_mast on mbh_Bill_cust_code=mcm_cust_code where mbh_bill_no in(" & seqno & ") and mcm_loyalty_allowed=1"
+                strSql = "select mcm_cust_code from med_bill_hdr inner join med_customer_mast on mbh_Bill_cust_code=mcm_cust_code where mbh_bill_no in(@seqno) and mcm_loyalty_allowed=1"
             ElseIf PRODUCTCODE = 1 Then
-                strSql = "select ccode from outstand  inner join acmas on code=ccode  where seqno=" & seqno & ""
+                strSql = "select ccode from outstand  inner join acmas on code=ccode  where seqno=@seqno"
             End If
-            ds1 = SQLCONN.GetDataTable(strSql, Nothing)
+            ds1 = SQLCONN.GetDataTable(strSql, Nothing, New Dictionary(Of String, Object) From {{"@seqno", seqno}})
             For i = 0 To ds1.Rows.Count - 1
                 If ds1.Rows(i).Item(0) <> 0 And get_SMSTYPEID("LOYALTY") <> 0 Then
                     MsgContent = "<ALERTS><SALESALERTS><LOYALTY>" & ds1.Rows(i).Item(0) & "</LOYALTY></SALESALERTS></ALERTS>"
@@ -222,7 +223,7 @@ Public Class clsCommonparser
         Try
             Dim strqry As String
             Dim i As Integer
-            ds1 = SQLCONN.GetDataTable(msgqry, Nothing)
+            ds1 = SQLCONN.GetDataTable(msgqry, Nothing, parmValues)
             If ds1.Rows.Count > 0 Then
                 If get_SMSTYPEID(Stype) <> 0 Then
                     strqry = "SELECT ami_var_name,ami_identifier,amf_field_name,AMI_HQ_TAG FROM ALERT_MESSAGE_IDENTIFIER,ALERT_MESSAGE_FIELDNAME  Where AMI_FIELD_ID = AMF_ID And AMF_PRODUCT_ID = " & PRODUCTCODE & " AND ami_alert_id =" & AlertId
@@ -239,8 +240,8 @@ Public Class clsCommonparser
                         If InStr(1, cusattr, "GFTENCRIPT") > 0 Then
                             cusattr = Trim(ds1.Rows(0).Item(cusattr) & "")
                             cusattr = fndecript(cusattr, "DECRYPT_KEY_PLACEHOLDER")
-                            msgcont = msgcont & "<key><" & UCase(ds.Rows(i).Item("AMI_HQ_TAG")) & "></key>"
-                            msgcont = msgcont & "<value><" & HttpUtility.HtmlEncode(cusattr) & "></value>"
+                            msgcont = msgcont & "<key>" & UCase(ds.Rows(i).Item("AMI_HQ_TAG")) & "</key>"
+                            msgcont = msgcont & "<value>" & HttpUtility.HtmlEncode(cusattr) & "</value>"
                         Else
                             If checkCol(ds1, cusattr) Then
                                 msgcont = msgcont & "<key>" & UCase(ds.Rows(i).Item("AMI_HQ_TAG")) & "</key>"
@@ -282,16 +283,17 @@ Public Class clsCommonparser
             WriteErrorLog(ex.Message, True, "clsCommonParrser", "get_SMSTYPEID", True, "")
         End Try
     End Function
+    ''' <summary>
+    ''' Each PARMn of the configured query, quoted or not, becomes the parameter @PARMn, whose
+    ''' value is the message's n-th field (parmValues).
+    ''' </summary>
     Public Sub Getparm(ByVal parmvalue As String)
-        parmvalue = Replace(UCase(parmvalue), "PARM1", parm1)
-        parmvalue = Replace(UCase(parmvalue), "PARM2", parm2)
-        parmvalue = Replace(UCase(parmvalue), "PARM3", parm3)
-        parmvalue = Replace(UCase(parmvalue), "PARM4", parm4)
-        parmvalue = Replace(UCase(parmvalue), "PARM5", parm5)
-        parmvalue = Replace(UCase(parmvalue), "PARM6", parm6)
-        parmvalue = Replace(UCase(parmvalue), "PARM7", parm7)
-        parmvalue = Replace(UCase(parmvalue), "PARM8", parm8)
-        parmvalue = Replace(UCase(parmvalue), "PARM9", parm9)
+        Dim values() As String = {parm1, parm2, parm3, parm4, parm5, parm6, parm7, parm8, parm9}
+        parmValues = New Dictionary(Of String, Object)
+        parmvalue = System.Text.RegularExpressions.Regex.Replace(UCase(parmvalue), "'?PARM([1-9])'?", "@PARM$1")
+        For n As Integer = 1 To 9
+            parmValues("@PARM" & n) = values(n - 1) & ""
+        Next
         parmqvalue = parmvalue
     End Sub
 End Class

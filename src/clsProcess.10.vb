@@ -81,7 +81,7 @@ Partial Friend Class clsProcess
                     requestDict.Add(update_request)
                     Dim finalUpdateRequest As Object = New JObject(New JProperty("outletDetails", requestDict))
                     WriteErrorLog(finalUpdateRequest.ToString(), False, "", "", False, "")
-                    Dim APIresponse As Object = WRequest(CommonVariable.TAserverPath & "/rest/registration/outlet/update?service_user_id=" & CommonVariable.CustId & "&passcode=" & CommonVariable.PassCode & "&orderno=" & CommonVariable.OrdNo & "&outlettypename=" & CommonVariable.PRODUCT_NAME, "POST", finalUpdateRequest.ToString, "application/json")
+                    Dim APIresponse As Object = WRequest(CommonVariable.TAserverPath & "/rest/registration/outlet/update?service_user_id=" & CommonVariable.CustId & "&passcode=" & Web.HttpUtility.UrlEncode(CommonVariable.PassCode) & "&orderno=" & Web.HttpUtility.UrlEncode(CommonVariable.OrdNo) & "&outlettypename=" & Web.HttpUtility.UrlEncode(CommonVariable.PRODUCT_NAME), "POST", finalUpdateRequest.ToString, "application/json")
                     Dim Value As JObject = Json.JsonConvert.DeserializeObject(APIresponse)
                     Dim messge As String
                     Dim status As String

@@ -50,7 +50,7 @@ Partial Friend Class clsProcess
                 ' exists. Its email id is sent as the userid.
                 If CommonVariable.SQLCONN.GetValueFromTbl("SELECT COUNT(TAO_IS_AUTO) FROM TA_ORDERNO WHERE TAO_IS_AUTO='Y' ", True, Nothing, 30) <> 0 Then
                     CommonVariable.mailid = CommonVariable.SQLCONN.GetValueFromTbl("SELECT TAO_EMAIL_ID FROM TA_ORDERNO WHERE TAO_IS_AUTO='Y' ", True, Nothing, 30)
-                    serverstatus = CommonVariable.clsprs.PingTrueserver(CommonVariable.TAserverPath & "/rest/registration/outlet/status?orderno=" & CommonVariable.OrdNo & "&autoprovisioning=true&shopname=" & CommonVariable.shopname & "&userid=" & CommonVariable.mailid & "&outlettypename=" & CommonVariable.PRODUCT_NAME, "GET")
+                    serverstatus = CommonVariable.clsprs.PingTrueserver(CommonVariable.TAserverPath & "/rest/registration/outlet/status?orderno=" & Web.HttpUtility.UrlEncode(CommonVariable.OrdNo) & "&autoprovisioning=true&shopname=" & Web.HttpUtility.UrlEncode(CommonVariable.shopname) & "&userid=" & Web.HttpUtility.UrlEncode(CommonVariable.mailid) & "&outlettypename=" & Web.HttpUtility.UrlEncode(CommonVariable.PRODUCT_NAME), "GET")
                     ' A credential mismatch clears all of TA_ORDERNO, so the next start finds no
                     ' order number and asks for registration again.
                     If serverstatus.ToString.StartsWith("error") Then

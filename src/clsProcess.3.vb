@@ -30,9 +30,9 @@ Partial Friend Class clsProcess
 
                     ' Any other checkmode leaves pingurl empty before the ping.
                     If checkmode = "NEW" Then
-                        pingurl = TAserverPath + "/rest/registration/newsignup?orderno=" + OrdNo + "&shopname=" + shopname + "&outlettypename=" + PRODUCT_NAME + "& adressLine1=" + address1 + "&adressLine2=" + address2 + "&outletCity=" + address3 + "&state=" + statename
+                        pingurl = TAserverPath + "/rest/registration/newsignup?orderno=" + Web.HttpUtility.UrlEncode(OrdNo) + "&shopname=" + Web.HttpUtility.UrlEncode(shopname) + "&outlettypename=" + Web.HttpUtility.UrlEncode(PRODUCT_NAME) + "&adressLine1=" + Web.HttpUtility.UrlEncode(address1) + "&adressLine2=" + Web.HttpUtility.UrlEncode(address2) + "&outletCity=" + Web.HttpUtility.UrlEncode(address3) + "&state=" + Web.HttpUtility.UrlEncode(statename)
                     ElseIf checkmode = "EXISTING" Then
-                        pingurl = TAserverPath + "/rest/registration/outlet/status?orderno=" + OrdNo + "&shopname=" + shopname + "&userid=" + mailid + "&outlettypename=" + PRODUCT_NAME
+                        pingurl = TAserverPath + "/rest/registration/outlet/status?orderno=" + Web.HttpUtility.UrlEncode(OrdNo) + "&shopname=" + Web.HttpUtility.UrlEncode(shopname) + "&userid=" + Web.HttpUtility.UrlEncode(mailid) + "&outlettypename=" + Web.HttpUtility.UrlEncode(PRODUCT_NAME)
                     End If
 
                     result = PingTrueserver(pingurl, "GET")
@@ -173,13 +173,15 @@ Partial Friend Class clsProcess
 
 
             If up_type = "FULL" Then
-                ' FULL resets the header to a single row holding the current database timestamp.
-                ' Only rows at or below that value are uploaded.
+                ' FULL resets the header to a single row whose new timestamp is the current
+                ' database timestamp; only rows at or below it are uploaded. The last timestamp
+                ' is 0 until every master is uploaded, so after a failed FULL run the next
+                ' periodic run sends every row again.
                 SQLCONN.ExecuteQry("delete from TA_TIMPSTAMP_HDR", True, Nothing, 30000)
                 ' Adding 0 turns the rowversion value into a number that can be compared in the
                 ' queries below.
                 LastTimeStamp = SQLCONN.GetValueFromTbl("select @@dbts+0", True, Nothing, 30)
-                SQLCONN.ExecuteQry("insert into TA_TIMPSTAMP_HDR(TTH_LAST_TIMESTAMP,TTH_NEW_TIMESTAMP) values(@@dbts+0,@@dbts+0)", True, Nothing, 30000)
+                SQLCONN.ExecuteQry("insert into TA_TIMPSTAMP_HDR(TTH_LAST_TIMESTAMP,TTH_NEW_TIMESTAMP) values(0,@@dbts+0)", True, Nothing, 30000)
             ElseIf up_type = "PERIODIC" Then
                 LastTimeStamp = SQLCONN.GetValueFromTbl("select TTH_LAST_TIMESTAMP FROM TA_TIMPSTAMP_HDR ", True, Nothing, 30)
                 ' The new timestamp is captured before any rows are read. It becomes the last
@@ -233,18 +235,18 @@ Partial Friend Class clsProcess
 
                 newdt = SQLCONN.GetDataTable(q_select, Nothing)
 
-                ' The batch is built as <names><name><COL>value</COL></name></names>. For example,
-                ' mastername "item" gives "<items><item><CODE>1</CODE></item></items>", and the
-                ' whole string is lowercased when it is sent.
+                ' The batch is built as <names><name><col>value</col></name></names>. For example,
+                ' mastername "item" gives "<items><item><code>1</code></item></items>": the tags
+                ' are lowercase, the values are sent as they are.
                 wholerow = "<" & Trim(mastername) & "s>"
                 For j As Integer = 0 To newdt.Rows.Count - 1
                     wholerow += "<" & Trim(mastername) & ">"
                     For s As Integer = 0 To split_col.Length - 1
 
                         If Not IsDBNull(newdt.Rows(j)(split_col(s).ToString)) Then
-                            wholerow += "<" & UCase(split_col(s).ToString) & ">" & XMlEncode(newdt.Rows(j)(split_col(s).ToString)) & "</" & UCase(split_col(s).ToString) & ">"
+                            wholerow += "<" & LCase(split_col(s).ToString) & ">" & XMlEncode(newdt.Rows(j)(split_col(s).ToString)) & "</" & LCase(split_col(s).ToString) & ">"
                         Else
-                            wholerow += "<" & UCase(split_col(s).ToString) & "></" & UCase(split_col(s).ToString) & ">"
+                            wholerow += "<" & LCase(split_col(s).ToString) & "></" & LCase(split_col(s).ToString) & ">"
                         End If
 
                     Next
@@ -259,7 +261,7 @@ Partial Friend Class clsProcess
 
                             wholerow += "</" & Trim(mastername) & "s>"
                             If wholerow <> "" Then
-                                If Not sendXML(LCase(wholerow), dt.Rows(i)("TML_ID"), up_type, "NEW", mastername) Then
+                                If Not sendXML(wholerow, dt.Rows(i)("TML_ID"), up_type, "NEW", mastername) Then
                                     ShowAlert("Issue occured in master sync. Please verify the Error log", "EvveVo TACC service", Infragistics.Win.DefaultableBoolean.Default, False)
                                     ' Leaving here skips the timestamp promotion after the loop.
                                     Exit Sub
@@ -277,7 +279,7 @@ Partial Friend Class clsProcess
                 wholerow += "</" & Trim(mastername) & "s>"
 
                 If wholerow <> "" Then
-                    If Not sendXML(LCase(wholerow), dt.Rows(i)("TML_ID"), up_type, "NEW", mastername) Then
+                    If Not sendXML(wholerow, dt.Rows(i)("TML_ID"), up_type, "NEW", mastername) Then
                         ShowAlert("Issue occured in master sync. Please verify theError log", "EvveVo TACC service", Infragistics.Win.DefaultableBoolean.Default, False)
                         Exit Sub
                     End If

@@ -15,30 +15,32 @@ Partial Friend Class clsProcess
             fetchdbfield = ""
         End If
 
-        ' One Try covers the whole loop. An exception on any row, such as a DBNull APN_DB_NAME,
-        ' skips every remaining pending row until the next call.
+        ' Each row has a Try of its own, so an exception on one row, such as a DBNull
+        ' APN_DB_NAME, is logged and the remaining pending rows are still sent.
         Try
             dtable = CON.GetDataTable("Select aid, apn_message, apn_retail_outletid, apn_tran_year" + fetchdbfield + " from alert_product_notify where apn_status='P'", Nothing)
             Dim permsg As Boolean
             For i As Integer = 0 To dtable.Rows.Count - 1
+                Try
+                    MSGNUM = 1
+                    permsg = False
 
-                MSGNUM = 1
-                permsg = False
+                    If PRODUCTCODE = 1 And InStr(UCase(CON.DB), "TRAC") = 0 Then
+                        fetchDBName = CStr(dtable.Rows(i)("APN_DB_NAME"))
+                    End If
 
-                If PRODUCTCODE = 1 And InStr(UCase(CON.DB), "TRAC") = 0 Then
-                    fetchDBName = CStr(dtable.Rows(i)("APN_DB_NAME"))
-                End If
-
-                ' Matching is a case-insensitive substring test with SENDMYGST checked first. Any
-                ' message matching neither keyword is treated as a bill acknowledgement.
-                If dtable.Rows(i)("apn_message").ToString.ToUpper.Contains("SENDMYGST") Then
-                    sendmygst(CStr(dtable.Rows(i)("apn_message") & ""), CInt(Val(dtable.Rows(i)("aid") & "")), CStr(dtable.Rows(i)("apn_tran_year") & ""), CON)
-                ElseIf dtable.Rows(i)("apn_message").ToString.ToUpper.Contains("RECEIVECUSTOMERGST") Then
-                    receivecustomergst(CStr(dtable.Rows(i)("apn_message") & ""), CInt(Val(dtable.Rows(i)("aid") & "")), CStr(dtable.Rows(i)("apn_tran_year") & ""), CON)
-                Else
-                    permsg = SendBillAck(CStr(dtable.Rows(i)("apn_message") & ""), CInt(Val(dtable.Rows(i)("aid") & "")), CStr(dtable.Rows(i)("apn_tran_year") & ""), CLng(Val(dtable.Rows(i)("Aid"))), CON)
-                End If
-
+                    ' Matching is a case-insensitive substring test with SENDMYGST checked first. Any
+                    ' message matching neither keyword is treated as a bill acknowledgement.
+                    If dtable.Rows(i)("apn_message").ToString.ToUpper.Contains("SENDMYGST") Then
+                        sendmygst(CStr(dtable.Rows(i)("apn_message") & ""), CInt(Val(dtable.Rows(i)("aid") & "")), CStr(dtable.Rows(i)("apn_tran_year") & ""), CON)
+                    ElseIf dtable.Rows(i)("apn_message").ToString.ToUpper.Contains("RECEIVECUSTOMERGST") Then
+                        receivecustomergst(CStr(dtable.Rows(i)("apn_message") & ""), CInt(Val(dtable.Rows(i)("aid") & "")), CStr(dtable.Rows(i)("apn_tran_year") & ""), CON)
+                    Else
+                        permsg = SendBillAck(CStr(dtable.Rows(i)("apn_message") & ""), CInt(Val(dtable.Rows(i)("aid") & "")), CStr(dtable.Rows(i)("apn_tran_year") & ""), CLng(Val(dtable.Rows(i)("Aid"))), CON)
+                    End If
+                Catch ex As Exception
+                    WriteErrorLog(ex.Message, True, "clsProcess", "notify", True, "")
+                End Try
 
             Next
         Catch ex As Exception

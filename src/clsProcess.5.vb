@@ -44,7 +44,7 @@ Partial Friend Class clsProcess
                         OP = ProductWiseSales(DT.Rows(I)("AS_DATE"), DT.Rows(I)("AS_PERFORM") & "")
                     End If
                     If InStr(UCase(OP), "ERROR_INFO") <> 0 Then
-                        SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_DETAIL = '" & Replace(Trim(Mid(OP, 1, 500)), "'", "''") & "' WHERE ASL_AS_ID = " & DT.Rows(I)("AS_ACH_ID"), True, Nothing, 30000)
+                        SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_DETAIL = '" & Replace(Trim(Mid(OP, 1, 500)), "'", "''") & "' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
                     ElseIf InStr(UCase(OP), "<STATUS>C</STATUS>") <> 0 Then
                         SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_STATUS = 'C' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
                     End If

@@ -84,9 +84,10 @@ Partial Friend Class clsProcess
                             ' replaced with the fetch database name followed by a dot.
                             SREQ = Replace(UCase(SREQ), "STRCONDB", CommonVariable.fetchDBName + ".")
                         End If
-                        ' The leading "0" makes an empty or null query result come out as 0. Val
-                        ' also stops at the first character that is not numeric.
-                        resamt = Val("" & "0" & "" & CommonVariable.SQLCONN.GetValueFromTbl(SREQ, True, Nothing, 30))
+                        ' An empty or null query result comes out as 0 (Val of ""), and a
+                        ' negative amount keeps its sign. Val stops at the first character that
+                        ' is not numeric.
+                        resamt = Val("" & CommonVariable.SQLCONN.GetValueFromTbl(SREQ, True, Nothing, 30))
                     End If
                 End If
 
@@ -378,14 +379,16 @@ Partial Friend Class clsProcess
             response.Close()
             WRequest = responseText
         Catch ex As Exception
-            sw = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\WEBREQ.txt", True)
-            sw.WriteLine("URL = " & MaskPasscode(URL) & "  :: POST DATA = " & POSTdata & "  :: Error Res=" & responseText)
             ' Callers check for the "error" prefix to tell a transport failure from a server
             ' reply, so keep this prefix unchanged.
             responseText = "error occurred: " & ex.Message
+            sw = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\WEBREQ.txt", True)
+            sw.WriteLine("URL = " & MaskPasscode(URL) & "  :: POST DATA = " & POSTdata & "  :: Error Res=" & responseText)
             WRequest = responseText
             sw.Close()
         Finally
+            ' Closing the response also closes its reader, and frees the connection after an error.
+            If response IsNot Nothing Then response.Close()
             request = Nothing
             response = Nothing
             responseText = Nothing

@@ -50,8 +50,8 @@ Partial Friend Class clsProcess
                 End If
             Next
             rNode = o.selectSingleNode("configlist/configDateTime")
-            If Trim(node.baseName) = "configDateTime" Then
-                SQLCONN.ExecuteQry("UPDATE TA_SETTINGSLIST SET TAS_CONFIG_DATE ='" & Replace(node.text, "'", "''") & "'", True, Nothing, 30000)
+            If rNode IsNot Nothing Then
+                SQLCONN.ExecuteQry("UPDATE TA_SETTINGSLIST SET TAS_CONFIG_DATE ='" & Replace(rNode.text, "'", "''") & "'", True, Nothing, 30000)
             End If
         Catch ex As Exception
             ErrorHandler.WriteErrorLog(ex.Message, False, "clsProcess", "StoreSettings", False, "")
@@ -188,7 +188,9 @@ Partial Friend Class clsProcess
     End Sub
     Public Sub AddToStartUp()
         Try
-            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True).SetValue("RayMediTACC", STR_MYAPP_PATH & "\RayMediTACC.exe")
+            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+                regKey.SetValue("RayMediTACC", STR_MYAPP_PATH & "\RayMediTACC.exe")
+            End Using
 
         Catch ex As Exception
             ErrorHandler.WriteErrorLog(ex.Message, False, "clsProcess", "AddToStartUp", False, "")

@@ -139,6 +139,7 @@ Partial Friend Class clsProcess
                             ' template placeholder.
                             If objXMLNode.Item(i).ChildNodes(0).InnerText.ToLower = "emailid" Then
                                 mailTo = objXMLNode.Item(i).ChildNodes(1).InnerText.ToString
+                                Continue For
                             Else
                                 AttributeSet = "AMF_ALERT_ID =" & alertid & " and AMI_HQ_TAG ='" & UCase(objXMLNode.Item(i).ChildNodes(0).InnerText.ToString) & "'"
                             End If
@@ -229,7 +230,7 @@ Partial Friend Class clsProcess
     End Function
 #End Region
 
-    Function GETVAT_VALUES(ByVal DT As DataTable, ByVal CONDITION As String, ByVal Colname As String) As DataRow
+    Function GETVAT_VALUES(ByVal DT As DataTable, ByVal CONDITION As String, ByVal Colname As String) As Object
         Dim rowTmp() As DataRow
         Try
             rowTmp = DT.Select(CONDITION)

@@ -52,7 +52,7 @@ Module common_connection
                     getConnectionString = "User ID=" & sql_username & "; Password=" & sql_password & ";Initial Catalog=" & DB_name & ";Data Source=" & ServerName & ";Application Name=" & ApplicationName & ""
                 End If
             ElseIf Trim(UCase(env)) = "VB" Then 'vb 6 environment
-                If sql_type = "localdb" Then
+                If sql_type.ToLower = "localdb" Then
                     getConnectionString = "Provider=SQLNCLI11;Data Source=(localdb)\mygft;Integrated Security=SSPI;Initial Catalog=" & DB_name
                 Else
                     getConnectionString = "Provider=sqloledb.1;Persist Security Info=true; User id=" & sql_username & ";password=" & sql_password & ";Initial Catalog=" & DB_name & ";data source=" & ServerName & ""
@@ -103,6 +103,7 @@ Module common_connection
                     iniPath = registrykey.GetValue("DEPATH") & "\localdata.ini"
                 End If
             End If
+            If registrykey IsNot Nothing Then registrykey.Close()
         End If
 
 

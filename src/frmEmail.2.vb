@@ -193,8 +193,8 @@ Partial Public Class frmEmail
                 Rowp(3) = dt.Rows(i).Item("TMDS_POP3SER")
                 Rowp(4) = dt.Rows(i).Item("TMDS_SMTPPort")
                 Rowp(5) = dt.Rows(i).Item("TMDS_POP3Port")
-                Rowp(6) = dt.Rows(i).Item("TMDS_POP3_SSL")
-                Rowp(7) = dt.Rows(i).Item("TMDS_SMTP_SSL")
+                Rowp(6) = dt.Rows(i).Item("TMDS_SMTP_SSL")
+                Rowp(7) = dt.Rows(i).Item("TMDS_POP3_SSL")
                 dtp.Rows.Add(Rowp)
             Next
             UGproperties1.DataSource = dtp

@@ -87,7 +87,7 @@ Partial Public Class frmEmail
 
         LoadEmailAlert(e.Cell.Row.Cells(0).Value)
 
-        If Not emailaddresscheck(e.Cell.SelText.ToString) Then
+        If Not emailaddresscheck(e.Cell.Row.Cells(2).Value.ToString) Then
             ugAlert.Enabled = False
         Else
             ugAlert.Enabled = True
@@ -163,13 +163,13 @@ Partial Public Class frmEmail
         Try
             For J = 0 To ugAlert.Rows.Count - 1
 
+                ' An alert ticked for this employee is turned on. One left unticked keeps its
+                ' status, since other employees may still have it.
                 If ugAlert.Rows(J).Cells("Active").Value = True Then
                     INCST = "Y"
                     cnt = cnt + 1
-                Else
-                    INCST = "N"
+                    SQLCONN.ExecuteQry("update TA_EMail_Alerts set TEA_Active_sts ='" & INCST & "' where TEA_Alert_ID=" & ugAlert.Rows(J).Cells("Id").Value & "", True, Nothing, 30000)
                 End If
-                SQLCONN.ExecuteQry("update TA_EMail_Alerts set TEA_Active_sts ='" & INCST & "' where TEA_Alert_ID=" & ugAlert.Rows(J).Cells("Id").Value & "", True, Nothing, 30000)
             Next
             If cnt = ugAlert.Rows.Count Then
                 chkflag = True
@@ -235,6 +235,7 @@ Partial Public Class frmEmail
                 Exit Function
             End If
         Catch ex As Exception
+            WriteErrorLog(ex.Message, True, "frmEmail", "saveEmployeeEmailid", True, "")
             saveEmployeeEmailid = False
         End Try
     End Function

@@ -212,13 +212,12 @@ Partial Public Class frmEmail
     End Sub
     Sub REport_Clear()
         Try
-            ' SelectionStart is a caret position, not an index, so a caret at 0 gives -1 and
-            ' clears the selection. Any out-of-range value throws, and the exception is ignored so
-            ' clearing never stops the caller.
-            cmbType.SelectedIndex = (cmbType.SelectionStart - 1)
+            ' Index -1 clears each selection. An exception is ignored so clearing never stops the
+            ' caller.
+            cmbType.SelectedIndex = -1
             cmbReportName.Text = Nothing
-            cmbEmpName.SelectedIndex = (cmbEmpName.SelectionStart - 1)
-            cmbDates.SelectedIndex = (cmbDates.SelectionStart - 1)
+            cmbEmpName.SelectedIndex = -1
+            cmbDates.SelectedIndex = -1
         Catch ex As Exception
 
         End Try
@@ -268,12 +267,6 @@ Partial Public Class frmEmail
                         cmbType.Focus()
                         Exit Sub
                     End If
-                    ' The new schedule's ID is taken as the current highest TRS_ID plus one,
-                    ' before anything is inserted. For example, existing IDs 1 to 7 give 8, and an
-                    ' empty table gives 0+1 = 1. The insert below does not write TRS_ID, so the
-                    ' time row keyed by maxVal matches the new schedule only if the database
-                    ' assigns that same next ID.
-                    maxVal = SQLCONN.GetValueFromTbl("select isnull(max(TRS_ID),0)+1 from TA_REP_SCHEDULER")
                     schDates = ""
                     SchTime = ""
 
@@ -310,13 +303,15 @@ Partial Public Class frmEmail
                     ' string goes into both TA_REP_SCH_TIME and TA_REP_SCHEDULER.
                     SchTime = Format(Timepicker.Value, "HH:mm").ToString
 
+                    ' New schedules are always stored with TRS_STATUS 1, meaning active. The new
+                    ' schedule's ID is the identity the database gives its row, read in the same
+                    ' batch, and its time row is keyed by it.
+                    maxVal = SQLCONN.GetValueFromTbl("insert into TA_REP_SCHEDULER(TRS_REPID,TRS_EMPID,TRS_TYPE,TRS_DATE,TRS_TIME,TRS_STATUS,TRS_REPORTNAME,TRS_COMPID) " _
+                                        & " values('" & Reportid & "','" & Empid & "','" & Replace(cmbType.Text, "'", "''") & "','" & Replace(schDates, "'", "''") & "','" & SchTime & "','1','" & Replace(ReportName, "'", "''") & "'," & DECompanyId & "); select scope_identity()")
                     ' This clears any leftover time row under this ID first, so at most one time
                     ' row exists per schedule ID.
                     SQLCONN.ExecuteQry("delete from  TA_REP_SCH_TIME where TRST_SCH_id='" & maxVal & "'")
                     SQLCONN.ExecuteQry("insert into TA_REP_SCH_TIME (TRST_SCH_id,TRST_Time) values('" & maxVal & "','" & SchTime & "')")
-                    ' New schedules are always stored with TRS_STATUS 1, meaning active.
-                    SQLCONN.ExecuteQry("insert into TA_REP_SCHEDULER(TRS_REPID,TRS_EMPID,TRS_TYPE,TRS_DATE,TRS_TIME,TRS_STATUS,TRS_REPORTNAME,TRS_COMPID) " _
-                                        & " values('" & Reportid & "','" & Empid & "','" & Replace(cmbType.Text, "'", "''") & "','" & Replace(schDates, "'", "''") & "','" & SchTime & "','1','" & Replace(ReportName, "'", "''") & "'," & DECompanyId & ")")
                 ElseIf addType = "SCH_UPP" Then
 
                     For Each ultraGridRow In UgScheduler.Rows

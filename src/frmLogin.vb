@@ -67,6 +67,7 @@ Public Class frmLogin
 
             Dim emailForm As New WindowsApplication1.frmEmail()
             emailForm.ShowDialog()
+            emailForm.Dispose()
             Me.Close()
             emailForm.Activate()
             emailForm = Nothing

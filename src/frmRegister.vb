@@ -64,7 +64,7 @@ Public Class frmRegister
                 lblSts.Text = "Please wait. Registration process in-progress..."
                 ' The registration call posts every value in the query string, and the response
                 ' text is read below.
-                results = clsprs.PingTrueserver(CommonVariable.TAserverPath & "/rest/registration/outlet?orderno=" & CommonVariable.OrdNo & "&shopname=" & CommonVariable.shopname & "&userid=" & txtUserName.Text & "&outlettypename=" & CommonVariable.PRODUCT_NAME, "POST")
+                results = clsprs.PingTrueserver(CommonVariable.TAserverPath & "/rest/registration/outlet?orderno=" & Web.HttpUtility.UrlEncode(CommonVariable.OrdNo) & "&shopname=" & Web.HttpUtility.UrlEncode(CommonVariable.shopname) & "&userid=" & Web.HttpUtility.UrlEncode(txtUserName.Text) & "&outlettypename=" & Web.HttpUtility.UrlEncode(CommonVariable.PRODUCT_NAME), "POST")
                 CommonVariable.mailid = txtUserName.Text
 
                 ' Text starting with "error" is logged and never parsed as XML. The form then

@@ -112,6 +112,7 @@ Module modApplicationPropertyInit_dotNet
                 strauth = regKey.GetValue("DEPATH") & "\auth.cfg"
             End If
         End If
+        If regKey IsNot Nothing Then regKey.Close()
 
 
         If System.IO.File.Exists(strauth) Then

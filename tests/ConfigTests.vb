@@ -123,12 +123,14 @@ Public Class ConfigTests
     <Fact>
     Public Sub J19_EmailTabSenderEventsAndTemplates()
         Exec("delete from TA_MAIL_CONTENT_STS where TMCS_TOEMAILID='test@sunrise-pharmacy.example'")
-        Dim domain As String = "", template As String = ""
+        Exec("update TA_MAIL_DOMAIN_SETTINGS set TMDS_SMTP_SSL='1'")
+        Dim domain As String = "", ssl As String = "", template As String = ""
         Configure(Sub(em)
                       em.TabC.SelectedTab = em.TabC.Tabs(1)
                       ' Sender details: the account's domain, e-mail on, a test mail, Add.
                       ClickCell(em.UGMain1, 0, 1)
                       domain = CStr(em.UGproperties1.Rows(0).Cells(1).Value)
+                      ssl = em.UGproperties1.Rows(0).Cells(6).Value & ":" & em.UGproperties1.Rows(0).Cells(7).Value
                       em.chkEnable.Checked = True
                       Ui.Answer(Function(f)
                                     If f.Text <> "Test mail" Then Return False
@@ -148,7 +150,12 @@ Public Class ConfigTests
                       Edit(em.ugEmp, 2, 2, "cashier@sunrise-pharmacy.example")
                       Ui.AnswerMessage("OK")
                       Raise(em.ugEmp, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                      ClickCell(em.ugEmp, 2, 2)
+                      Assert.True(em.ugAlert.Enabled)
                       ClickCell(em.ugEmp, 2, 1)
+                      ' Saved unticked for the cashier, the alert stays on for the manager.
+                      OK(em.cmdEmpMap)
+                      Assert.Equal("Y", Value("select TEA_ACTIVE_STS from TA_EMAIL_ALERTS where TEA_ALERT_ID=3"))
                       Edit(em.ugAlert, 0, 3, True)
                       OK(em.cmdEmpMap)
                       ' Templates: a tag at the caret, the signature.
@@ -162,6 +169,7 @@ Public Class ConfigTests
                       OK(em.cmdTemplate)
                   End Sub)
         Assert.Equal("sunrise-pharmacy.example", domain)
+        Assert.Equal("1:0", ssl)
         Assert.Equal(1, CInt(Value("select TAS_EMAIL_STS from TA_ACTIVE_STS")))
         Assert.Equal("TestMail", Value("select TMCS_SUBJECT from TA_MAIL_CONTENT_STS where TMCS_TOEMAILID='test@sunrise-pharmacy.example'"))
         Assert.StartsWith("Mail Configuration is now moved to POS!", Ui.Messages(0))
@@ -255,6 +263,8 @@ Public Class ConfigTests
 
     <Fact>
     Public Sub SchedulerEntryNeedsReportEmployeeTypeAndDays()
+        ' A schedule was added and deleted before: the database does not give its ID again.
+        Exec("insert into TA_REP_SCHEDULER (TRS_STATUS) values (1); delete from TA_REP_SCHEDULER")
         Configure(Sub(em)
                       em.TabC.SelectedTab = em.TabC.Tabs(2)
                       em.cmdaddsch.PerformClick()
@@ -276,6 +286,8 @@ Public Class ConfigTests
                       "Please select the days!", "Report scheduler saved successfully!", "Report scheduler saved successfully!"}, Ui.Messages.ToArray())
         Assert.Equal({"Monthly 15 Stock Report", "Daily  Stock Report"},
                      Table("select TRS_TYPE,TRS_DATE,TRS_REPORTNAME from TA_REP_SCHEDULER order by TRS_ID").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+        ' Each schedule's time row is keyed by the ID the database gave it.
+        Assert.Equal(2, CInt(Value("select count(*) from TA_REP_SCHEDULER inner join TA_REP_SCH_TIME on TRST_SCH_ID=TRS_ID and TRST_TIME=TRS_TIME")))
     End Sub
 
     <Fact>

@@ -83,6 +83,15 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
+    Public Sub J1_ANewUpdateAloneEndsWhenItsWindowCloses()
+        Dim before As String() = Windows()
+        Dim updated As Process = Launch("NEWUPDATE")
+        mainWindow = NewWindow(before)
+        Menu(8)
+        Assert.True(updated.WaitForExit(30000))
+    End Sub
+
+    <Fact>
     Public Sub J14_DeactivateRemovesTheOutletAndEnds()
         Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True).SetValue("RayMediTACC", "RayMediTACC.exe")
         Dim p As Process = Program()

@@ -102,7 +102,7 @@ Public Class ServiceRuleTests
         Dim n As Integer = Records("masters").Length
         Ui.Run(Sub() CommonVariable.runfrm.mnuUploadFull.PerformClick())
         Assert.Equal({301, 300, 0}, Batches("customer", n))
-        Assert.Contains(Since("masters", n), Function(r) r(2).Contains("<mcm_cust_name>tom &amp; jerry&apos;s &lt;shop&gt; &quot;1&quot;</mcm_cust_name>"))
+        Assert.Contains(Since("masters", n), Function(r) r(2).Contains("<mcm_cust_name>Tom &amp; Jerry&apos;s &lt;Shop&gt; &quot;1&quot;</mcm_cust_name>"))
     End Sub
 
     <Fact>
@@ -123,5 +123,13 @@ Public Class ServiceRuleTests
         Assert.Equal({1}, Batches("customer", n))
         Assert.Equal(Stamps()(1), Stamps()(0))
         Assert.True(Stamps()(0) >= failed(1))
+        ' A customer added before a FULL run that fails goes up with the next periodic run.
+        Exec(Customers(20001, 1))
+        WriteAlertServer(StartTests.Outlet(True).Replace("<passcode>pc1001<", "<passcode>changed<"))
+        Ui.Run(Sub() CommonVariable.runfrm.mnuUploadFull.PerformClick())
+        Serve()
+        n = Records("masters").Length
+        Ui.Run(Sub() CommonVariable.runfrm.mnuUploadPeriodic.PerformClick())
+        Assert.Equal({1}, Batches("customer", n))
     End Sub
 End Class

@@ -131,7 +131,9 @@ Public Class ServiceTests
                              "<party code=""P1"" name=""Ann &amp; Co"" phone=""98765"" overdue=""150""/><party code=""P2"" name=""Ben"" phone=""0"" overdue=""75""/></ledger>")
         Environment.SetEnvironmentVariable("ACCOUNTS_LEDGER", Work & "/ledger.xml")
         Dim at As String = MinuteAgo().Replace(":", ".")
-        StartService(Trg(30, "DAILY", "1", at) & Trg(5004, "DAILY", "1", at) & Trg(60, "DAILY", "1", at) & Trg(62, "DAILY", "1", at) & Trg(101, "DAILY", "101:102", at))
+        ' 61: a day's sales less a target of 500, below zero on the demo day.
+        StartService(Trg(30, "DAILY", "1", at) & Trg(5004, "DAILY", "1", at) & Trg(60, "DAILY", "1", at) & Trg(61, "DAILY", "1", at) & Trg(62, "DAILY", "1", at) & Trg(101, "DAILY", "101:102", at),
+                     "delete from ALERT_QRY_EXEC where AQE_ACD_ID=61; insert into ALERT_QRY_EXEC select 61, AQE_PRODUCT_ID, AQE_COLUMN_NAME + '-500', AQE_COLUMN_CAPTION, AQE_FROM_TAB, AQE_WHERE_COND, AQE_AUD_DB from ALERT_QRY_EXEC where AQE_ACD_ID=60")
         Dim n As Integer = Records("sms").Length
         Ui.Run(Sub() CommonVariable.clsprs.SchedulerTrigger())
         Dim sent As String() = Since("sms", n).Select(Function(r) r(1) & " " & r(2)).ToArray()
@@ -139,10 +141,11 @@ Public Class ServiceTests
                       "success <sms><type>5004</type><attributeValue><entry><key>CONTACT_NAME</key><value>Ann &amp; Co</value></entry><entry><key>AMOUNT</key><value>150</value></entry>" &
                       "<entry><key>CONTACT_TEL</key><value>98765</value></entry></attributeValue></sms>",
                       "success <sms><type>60</type><attributeValue><entry><key>AMOUNT</key><value>265</value></entry></attributeValue></sms>",
+                      "success <sms><type>61</type><attributeValue><entry><key>AMOUNT</key><value>-235</value></entry></attributeValue></sms>",
                       "success <sms><type>62</type><attributeValue><entry><key>VALUES</key><value>Card : 40.00 :: Cash : 225.00 :: Credit Note : 0 :: </value></entry></attributeValue></sms>",
                       "success <sms><type>101</type><attributeValue><entry><key>VALUE</key><value> 101~30.00~3.00 ::  102~160.00~2.00 </value></entry></attributeValue></sms>"}, sent)
         ' The accounts and query jobs close their log rows; the summaries keep theirs at P.
-        Assert.Equal("30:C,5004:C,60:C,62:P,101:P", Rows("select AS_ACD_ID, ASL_STATUS from TA_SCHEDULER_LOG inner join TA_SCHEDULER on AS_ID=ASL_AS_ID order by ASL_ID"))
+        Assert.Equal("30:C,5004:C,60:C,61:C,62:P,101:P", Rows("select AS_ACD_ID, ASL_STATUS from TA_SCHEDULER_LOG inner join TA_SCHEDULER on AS_ID=ASL_AS_ID order by ASL_ID"))
     End Sub
 
     <Fact>
@@ -195,6 +198,10 @@ Public Class ServiceTests
         Exec("delete from TA_SETTINGSLIST")
         Ui.Run(Sub() CommonVariable.runfrm.mnuDownload.PerformClick())
         Assert.Equal(8, CInt(Value("select count(*) from TA_SETTINGSLIST")))
+        ' The configuration's date is stored wherever the list holds it.
+        Ui.Run(Sub() CommonVariable.clsprs.StoreSettings("<configlist><configDateTime>2026-12-15 09:30:00</configDateTime>" &
+                                                         "<config><id>1</id><name>BILLSAVE</name><status>A</status></config></configlist>"))
+        Assert.Equal("2026-12-15 09:30:00", Value("select TAS_CONFIG_DATE from TA_SETTINGSLIST"))
     End Sub
 
     <Fact>

@@ -161,8 +161,8 @@ Public Class StartTests
 
     <Fact>
     Public Sub J4_AutoProvisioningRegistersTheOutlet()
-        Exec("delete from TA_ORDERNO; insert into TA_ORDERNO (TAO_IS_AUTO,TAO_EMAIL_ID) values ('Y','owner@sunrise.example')")
-        WriteAlertServer(Outlet(True))
+        Exec("delete from TA_ORDERNO; insert into TA_ORDERNO (TAO_IS_AUTO,TAO_EMAIL_ID) values ('Y','owner+alerts@sunrise.example')")
+        WriteAlertServer(Outlet(True).Replace("owner@", "owner+alerts@"))
         Ui.AnswerMessage("Cancel")
         StartProgram()
         Assert.Equal("ACTIVENEW", CommonVariable.RunMode)

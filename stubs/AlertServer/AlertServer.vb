@@ -255,8 +255,8 @@ Module AlertServer
         Return Md5Hex(If(c Is Nothing, "", c.OuterXml) & "|" & If(t Is Nothing, "", t.OuterXml))
     End Function
 
-    ' configlist: the config elements, then configDateTime (StoreSettings reads it only as the last
-    ' child). triggerDatas: the trigger elements. Either download marks the configuration as fetched.
+    ' configlist: the config elements, then configDateTime. triggerDatas: the trigger elements.
+    ' Either download marks the configuration as fetched.
     Function Download(q As Dictionary(Of String, String), root As String) As String
         Dim o As XmlNode = Nothing, err As String = Auth(q, "service_user_id", o)
         If err <> "" Then Return Fail(err)

@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server's engine: keeps each catalog as a SQLite file, runs the program's T-SQL
 ' batches on it (rewritten by TSql.vb) with typed results, and runs the POS procedures the program
-' calls (sp_my_gstinupdate, crosstab_view) as small real implementations.
+' calls (sp_my_gstinupdate, crosstab_view) as small real implementations, and parameterized
+' statements (sp_executesql).
 Imports System.Data
 Imports System.IO
 Imports System.Text.RegularExpressions
@@ -370,7 +371,7 @@ Partial Public Class Engine
         Dim close = Match(tk, a + 1)
         Select Case tk(a).Text.ToLowerInvariant()
             Case "count" : Return New ColType With {.Type = GetType(Int32)}
-            Case "ident_current" : Return New ColType With {.Type = GetType(Decimal)}
+            Case "ident_current", "scope_identity" : Return New ColType With {.Type = GetType(Decimal)}
             Case "getdate", "dateadd" : Return New ColType With {.Type = GetType(DateTime)}
             Case "convert" : Return FromDecl(Span(tk, a + 2, FindTop(tk, a + 2, close, ",") - 1))
             Case "cast" : Return FromDecl(Span(tk, FindTop(tk, a + 2, close, "as") + 1, close - 1))
@@ -439,6 +440,7 @@ Partial Public Class Engine
         Select Case name.Split("."c).Last().Trim("["c, "]"c).ToLowerInvariant()
             Case "sp_my_gstinupdate" : Return GstinUpdate(ps)
             Case "crosstab_view" : Return Crosstab(ps)
+            Case "sp_executesql" : Return ExecuteSql(ps)
         End Select
         Throw New SqlFault("Could not find stored procedure '" & name & "'.", 2812)
     End Function
@@ -459,6 +461,27 @@ Partial Public Class Engine
         Dim n = NonQuery(sql, gst, If(state, DBNull.Value), If(code, DBNull.Value))
         For Each p In ps.Where(Function(x) x.IsOutput) : p.Value = n > 0 : Next
         Return New List(Of SqlResult) From {New SqlResult With {.RowsAffected = n}}
+    End Function
+
+    ' sp_executesql @stmt, @params, @name = value ...: runs the statement with each parameter's
+    ' value standing where the statement names it.
+    Private Function ExecuteSql(ps As List(Of SqlParam)) As List(Of SqlResult)
+        Dim res As New List(Of SqlResult)
+        For Each s In Statements(Tokenize(CStr(ps(0).Value)))
+            For k = 0 To s.Count - 1
+                Dim t = s(k), p = ps.Skip(2).FirstOrDefault(Function(x) t.Kind = "v"c AndAlso x.Name.Equals(t.Text, StringComparison.OrdinalIgnoreCase))
+                If p Is Nothing Then Continue For
+                If TypeOf p.Value Is DBNull Then
+                    s(k) = New Tok With {.Kind = "w"c, .Text = "null"}
+                ElseIf TypeOf p.Value Is String Then
+                    s(k) = New Tok With {.Kind = "s"c, .Text = CStr(p.Value)}
+                Else
+                    s(k) = New Tok With {.Kind = "n"c, .Text = Convert.ToString(p.Value, Inv)}
+                End If
+            Next
+            Exec(s, res)
+        Next
+        Return res
     End Function
 
     ' crosstab_view @select, @sumfunc, @pivot, @table, @target: keeps the query's first column and

@@ -195,6 +195,7 @@ Partial Public Class Engine
                     Case "ident_current"
                         sb.Append("(SELECT seq FROM sqlite_sequence WHERE name = " & Lit(tk(i + 2).Text) & " COLLATE NOCASE) ")
                         i = close + 1 : Continue While
+                    Case "scope_identity" : sb.Append("last_insert_rowid() ") : i = close + 1 : Continue While
                     Case "charindex", "month", "day", "year", "datediff", "left", "right", "dateadd", "formatdatetime"
                         Dim int = lw = "charindex" OrElse lw = "month" OrElse lw = "day" OrElse lw = "year" OrElse lw = "datediff"
                         sb.Append(If(int, "CAST(", "") & "tsql('" & lw & "'")
