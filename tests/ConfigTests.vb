@@ -3,7 +3,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports WindowsApplication1
 
 ''' <summary>
-''' The configuration screens (J17-J20): Alerts -> Configuration on the started main window opens
+''' The configuration screens: Alerts -> Configuration on the started main window opens
 ''' frmLogin with ShowDialog, the login opens frmEmail; the tests fill in and click their controls
 ''' as a user does and answer the message boxes.
 ''' </summary>
@@ -93,7 +93,7 @@ Public Class ConfigTests
     End Function
 
     <Fact>
-    Public Sub J17_EmployeeLoginOpensTheConfiguration()
+    Public Sub EmployeeLoginOpensTheConfiguration()
         Dim user As String = Nothing
         Configure(Sub(em) user = em.lblactiveusername.Text)
         Assert.Equal("owner@sunrise.example", user.Trim())
@@ -101,7 +101,7 @@ Public Class ConfigTests
     End Sub
 
     <Fact>
-    Public Sub J18_SmsTabRunsItsFiveRowsAndStoresTheSmsSwitch()
+    Public Sub SmsTabRunsItsFiveRowsAndStoresTheSmsSwitch()
         Exec("delete from TA_SETTINGSLIST")
         Dim masters = Records("masters").Length
         Dim seen As New List(Of Boolean)
@@ -121,7 +121,7 @@ Public Class ConfigTests
     End Sub
 
     <Fact>
-    Public Sub J19_EmailTabSenderEventsAndTemplates()
+    Public Sub EmailTabSenderEventsAndTemplates()
         Exec("delete from TA_MAIL_CONTENT_STS where TMCS_TOEMAILID='test@sunrise-pharmacy.example'")
         Exec("update TA_MAIL_DOMAIN_SETTINGS set TMDS_SMTP_SSL='1'")
         Dim domain As String = "", ssl As String = "", template As String = ""
@@ -193,7 +193,7 @@ Public Class ConfigTests
     End Sub
 
     <Fact>
-    Public Sub J20_ReportSchedulerAddToggleDeleteAndMailContent()
+    Public Sub ReportSchedulerAddToggleDeleteAndMailContent()
         Dim shown As Integer
         Configure(Sub(em)
                       em.TabC.SelectedTab = em.TabC.Tabs(2)

@@ -3,7 +3,7 @@ Imports System.Threading
 Imports Microsoft.Win32
 
 ''' <summary>
-''' What ends or refuses the process: a second copy (J1), Deactivate (J14) and Exit (J15). These
+''' What ends or refuses the process: a second copy, Deactivate and Exit. These
 ''' tests run RayMediTACC.exe in a process of its own as start.sh runs it, and click its menu and
 ''' answer its message box with xdotool, as a user does.
 ''' </summary>
@@ -66,7 +66,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J1_ASecondCopyEndsWhileTheFirstRunsUnlessItIsANewUpdate()
+    Public Sub ASecondCopyEndsWhileTheFirstRunsUnlessItIsANewUpdate()
         Dim first As Process = Program()
         Try
             Assert.True(Launch().WaitForExit(60000))
@@ -83,7 +83,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J1_ANewUpdateAloneEndsWhenItsWindowCloses()
+    Public Sub ANewUpdateAloneEndsWhenItsWindowCloses()
         Dim before As String() = Windows()
         Dim updated As Process = Launch("NEWUPDATE")
         mainWindow = NewWindow(before)
@@ -92,7 +92,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J14_DeactivateRemovesTheOutletAndEnds()
+    Public Sub DeactivateRemovesTheOutletAndEnds()
         Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True).SetValue("RayMediTACC", "RayMediTACC.exe")
         Dim p As Process = Program()
         Dim before As String() = Windows()
@@ -107,7 +107,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J15_ExitMarksTheOutletInactiveAndEnds()
+    Public Sub ExitMarksTheOutletInactiveAndEnds()
         Dim p As Process = Program()
         Assert.Equal(1, CInt(Value("select TAO_ACTIVE from TA_ORDERNO")))
         Menu(8)

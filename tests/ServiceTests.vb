@@ -1,7 +1,7 @@
 Imports WindowsApplication1
 
 ''' <summary>
-''' The running service (J5-J11) on a registered outlet: the program started as Main starts it, its
+''' The running service on a registered outlet: the program started as Main starts it, its
 ''' timer stopped, and clsProcess driven on the UI thread as the timer's tick and the Alerts menu
 ''' drive it.
 ''' </summary>
@@ -83,7 +83,7 @@ Public Class ServiceTests
     End Function
 
     <Fact>
-    Public Sub J5_EventAlertsAreSentMarkedAndMailed()
+    Public Sub EventAlertsAreSentMarkedAndMailed()
         StartService(sql:="update TA_ACTIVE_STS set TAS_EMAIL_STS=1")
         ' A start that downloads nothing: the process knows only the settings in the database.
         Ui.Run(Sub() CommonVariable.DT_GetValues = New DataTable)
@@ -113,7 +113,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub J6_GstInformationGoesOutAndComesIn()
+    Public Sub GstInformationGoesOutAndComesIn()
         StartService(sql:="update MED_CUSTOMER_MAST set MCM_GSTIN=NULL; update MED_SUPPLIER_MAST set MSUP_GSTIN=NULL; insert into ALERT_PRODUCT_NOTIFY (APN_MESSAGE,APN_STATUS) values " &
                    "('<ALERTS><SENDMYGST><COMPANYCODE>1</COMPANYCODE><GSTNO>33AAACD1234F1Z5</GSTNO><STATECODE>33</STATECODE></SENDMYGST></ALERTS>','P'), ('<ALERTS><RECEIVECUSTOMERGST/></ALERTS>','P')")
         Dim n As Integer = Records("gst").Length
@@ -126,7 +126,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub J7_ScheduledSmsAreSentAndLogged()
+    Public Sub ScheduledSmsAreSentAndLogged()
         IO.File.WriteAllText(Work & "/ledger.xml", "<ledger><entry date=""today"" kind=""R"" amount=""100""/><entry date=""today"" kind=""R"" amount=""23.456""/>" &
                              "<party code=""P1"" name=""Ann &amp; Co"" phone=""98765"" overdue=""150""/><party code=""P2"" name=""Ben"" phone=""0"" overdue=""75""/></ledger>")
         Environment.SetEnvironmentVariable("ACCOUNTS_LEDGER", Work & "/ledger.xml")
@@ -149,7 +149,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub J8_ReportMailIsQueuedForTheEmployee()
+    Public Sub ReportMailIsQueuedForTheEmployee()
         StartService(sql:="update TA_ACTIVE_STS set TAS_EMAIL_STS=1, TAS_REP_MAIL_CONTENT='Dear <<EMPLOYEE>>, the <<REPORT>> report is attached.'; " &
                    "insert into TA_REP_SCHEDULER (TRS_REPID,TRS_EMPID,TRS_TYPE,TRS_DATE,TRS_TIME,TRS_STATUS,TRS_REPORTNAME,TRS_COMPID) values (1001,2,'DAILY','','" & MinuteAgo() & "',1,'Sales Report',1); " &
                    "insert into TA_REP_SCH_TIME select TRS_ID,TRS_TIME from TA_REP_SCHEDULER")
@@ -161,7 +161,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub J9_RemindersGoOutOnceADay()
+    Public Sub RemindersGoOutOnceADay()
         StartService()
         Dim n As Integer = Records("sms").Length
         Ui.Run(Sub() CommonVariable.clsprs.DailyAlertRemainder())
@@ -182,7 +182,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub J10_SettingsAreDownloadedWhenChangedAndFromTheMenu()
+    Public Sub SettingsAreDownloadedWhenChangedAndFromTheMenu()
         StartService(Trg(30, "DAILY", "1"))
         Assert.Equal("1:BILLSAVE:A,2:ZEROSTOCK:A,3:MINSTOCK:A,4:MAXSTOCK:I,6:BDAY:A,7:WDAY:A,51:AMCREM:A,70:CUSTAPPREM:A",
                      Rows("select TAS_ID, TAS_NAME, TAS_STATUS from TA_SETTINGSLIST"))
@@ -205,7 +205,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub J11_MastersGoUpInBatchesFullThenPeriodic()
+    Public Sub MastersGoUpInBatchesFullThenPeriodic()
         StartService(sql:="delete from MED_CUSTOMER_MAST where MCM_CUST_CODE >= 10000; " & Customers(10000, 650))
         Dim total As Integer = CInt(Value("select count(*) from MED_CUSTOMER_MAST"))
         Dim n As Integer = Records("masters").Length

@@ -1,7 +1,7 @@
 Imports WindowsApplication1
 
 ''' <summary>
-''' Start and registration (J1-J4) and the service menu (J12-J16), through the main window as
+''' Start and registration and the service menu, through the main window as
 ''' Main starts it.
 ''' </summary>
 Public Class StartTests
@@ -41,7 +41,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J1_StartOnRegisteredOutletRunsTheService()
+    Public Sub StartOnRegisteredOutletRunsTheService()
         Registered()
         IO.File.Delete(Work & "/product/localdata.ini")
         IO.File.Copy(Root & "/src/localdata.ini", Work & "/product/localdata.ini")
@@ -91,7 +91,7 @@ Public Class StartTests
     End Function
 
     <Fact>
-    Public Sub J2_RegisterExistingCustomerStoresTheCredentials()
+    Public Sub RegisterExistingCustomerStoresTheCredentials()
         Exec("delete from TA_ORDERNO; delete from TA_SETTINGSLIST")
         WriteAlertServer(Outlet(True))
         AnswerRegistration("owner@sunrise.example")
@@ -110,7 +110,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J2_RegistrationRules()
+    Public Sub RegistrationRules()
         ' Not purchased: the server answers initiated and the client waits in CHECK mode.
         Exec("delete from TA_ORDERNO")
         WriteAlertServer(Outlet(False))
@@ -134,7 +134,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J3_BuyNowOpensTheStoreAndWaitsForThePurchase()
+    Public Sub BuyNowOpensTheStoreAndWaitsForThePurchase()
         Exec("delete from TA_ORDERNO")
         WriteAlertServer(Outlet(False))
         AnswerRegistration(Nothing)
@@ -160,7 +160,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J4_AutoProvisioningRegistersTheOutlet()
+    Public Sub AutoProvisioningRegistersTheOutlet()
         Exec("delete from TA_ORDERNO; insert into TA_ORDERNO (TAO_IS_AUTO,TAO_EMAIL_ID) values ('Y','owner+alerts@sunrise.example')")
         WriteAlertServer(Outlet(True).Replace("owner@", "owner+alerts@"))
         Ui.AnswerMessage("Cancel")
@@ -175,7 +175,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J12_SmsPackageWarnsAtStartAndShowsTheBalanceFromTheMenu()
+    Public Sub SmsPackageWarnsAtStartAndShowsTheBalanceFromTheMenu()
         Registered()
         Dim near As String = Format(Now.AddDays(5), "yyyy-MM-dd")
         WriteAlertServer(Outlet(True).Replace(Format(Now.AddDays(60), "yyyy-MM-dd"), near))
@@ -188,7 +188,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J13_PurgeAtStartMarksPendingAlertsDeleted()
+    Public Sub PurgeAtStartMarksPendingAlertsDeleted()
         Registered()
         Exec("insert into ALERT_PRODUCT_NOTIFY (APN_MESSAGE,APN_STATUS) select 'x','P' from MED_ITEM_HDR a, MED_ITEM_HDR b, MED_ITEM_HDR c, MED_ITEM_HDR d")
         Dim pending As Integer = CInt(Value("select count(*) from ALERT_PRODUCT_NOTIFY"))
@@ -200,7 +200,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J16_StopAndStartServiceFromTheMenu()
+    Public Sub StopAndStartServiceFromTheMenu()
         Registered()
         StartProgram()
         Ui.Run(Sub() mainForm.mnuStop.PerformClick())
