@@ -68,7 +68,7 @@ Partial Friend Class clsProcess
                 ' successful reply, so a successful upload happens once per installation.
                 Dim status_update As String = getLocalData("alertUserDetailsUpdateStatus", "LOCAL")
                 If status_update = "" Then
-                    Dim requestDict As New JArray()
+                    Dim outletList As New JArray()
                     Dim update_request As New JObject(
                 New JProperty("outletName", CommonVariable.shopname),
                 New JProperty("adressLine1", CommonVariable.address1),
@@ -78,8 +78,8 @@ Partial Friend Class clsProcess
                 New JProperty("outletTypeName", CommonVariable.PRODUCT_NAME),
                 New JProperty("custId", CommonVariable.CustId))
 
-                    requestDict.Add(update_request)
-                    Dim finalUpdateRequest As Object = New JObject(New JProperty("outletDetails", requestDict))
+                    outletList.Add(update_request)
+                    Dim finalUpdateRequest As Object = New JObject(New JProperty("outletDetails", outletList))
                     WriteErrorLog(finalUpdateRequest.ToString(), False, "", "", False, "")
                     Dim APIresponse As Object = WRequest(CommonVariable.TAserverPath & "/rest/registration/outlet/update?service_user_id=" & CommonVariable.CustId & "&passcode=" & Web.HttpUtility.UrlEncode(CommonVariable.PassCode) & "&orderno=" & Web.HttpUtility.UrlEncode(CommonVariable.OrdNo) & "&outlettypename=" & Web.HttpUtility.UrlEncode(CommonVariable.PRODUCT_NAME), "POST", finalUpdateRequest.ToString, "application/json")
                     Dim Value As JObject = Json.JsonConvert.DeserializeObject(APIresponse)

@@ -138,10 +138,10 @@ Partial Friend Class clsProcess
                             ' The "emailid" entry only sets the recipient and is not used as a
                             ' template placeholder.
                             If objXMLNode.Item(i).ChildNodes(0).InnerText.ToLower = "emailid" Then
-                                mailTo = objXMLNode.Item(i).ChildNodes(1).InnerText.ToString
+                                mailTo = objXMLNode.Item(i).ChildNodes(1).InnerText
                                 Continue For
                             Else
-                                AttributeSet = "AMF_ALERT_ID =" & alertid & " and AMI_HQ_TAG ='" & UCase(objXMLNode.Item(i).ChildNodes(0).InnerText.ToString) & "'"
+                                AttributeSet = "AMF_ALERT_ID =" & alertid & " and AMI_HQ_TAG ='" & UCase(objXMLNode.Item(i).ChildNodes(0).InnerText) & "'"
                             End If
                         End If
 
@@ -176,7 +176,6 @@ Partial Friend Class clsProcess
     End Function
 
     Function mailHistory(ByVal Alertdesc As String, ByVal MContent As String, ByVal Emailid As String, ByVal source As String, Optional ByVal Isattach As Integer = 0, Optional ByVal reportID As String = "", Optional ByVal companyID As String = "1") As Integer
-        Dim hisString As String
         Dim tmpHisid As Integer
         Dim processList As Process() = Nothing
         Dim proc As Process
@@ -214,11 +213,10 @@ Partial Friend Class clsProcess
                 ' The history id is read back as the highest id, so this relies on no other
                 ' history row being inserted between the insert above and this read.
                 tmpHisid = SQLCONN.GetValueFromTbl("select isnull(max(TMSH_id),0) from TA_Mail_Sent_History", True, Nothing, 30)
-                hisString = tmpHisid
                 ' The content row is linked to its history row through TMCS_HIS_ID, and the target
                 ' database name is stored with it so the background mailer knows which company
                 ' database the mail belongs to.
-                SQLCONN.ExecuteQry("insert into TA_Mail_Content_sts (TMCS_Subject,TMCS_Content,TMCS_ToEmailID,TMCS_HIS_ID,TMCS_is_attach,TMCS_ReportId,tmcs_databasename) values('" & Replace(Alertdesc, "'", "''") & "','" & Replace(MContent, "'", "''") & "','" & Replace(Emailid, "'", "''") & "'," & hisString & ",'" & Isattach & "','" & Replace(reportID, "'", "''") & "','" & tmpDBName & "')", True, Nothing, 30000)
+                SQLCONN.ExecuteQry("insert into TA_Mail_Content_sts (TMCS_Subject,TMCS_Content,TMCS_ToEmailID,TMCS_HIS_ID,TMCS_is_attach,TMCS_ReportId,tmcs_databasename) values('" & Replace(Alertdesc, "'", "''") & "','" & Replace(MContent, "'", "''") & "','" & Replace(Emailid, "'", "''") & "'," & tmpHisid & ",'" & Isattach & "','" & Replace(reportID, "'", "''") & "','" & tmpDBName & "')", True, Nothing, 30000)
             End If
         Catch ex As Exception
             WriteErrorLog(ex.Message, True, "clsProcess", "mailHistory", True, "")
@@ -377,7 +375,7 @@ Partial Friend Class clsProcess
 
                     individualOverDue = Split(CombinedOverdue(k), "!@#$%")
                     ' Parties whose phone is empty or "0" get no SMS.
-                    If individualOverDue(3).ToString = "" Or individualOverDue(3).ToString = "0" Then
+                    If individualOverDue(3) = "" Or individualOverDue(3) = "0" Then
                     Else
                         valuexml = "<entry><key>CONTACT_NAME</key><value>" & System.Web.HttpUtility.HtmlEncode(individualOverDue(1)) & "</value></entry>"
                         valuexml = valuexml & "<entry><key>AMOUNT</key><value>" & individualOverDue(2) & "</value></entry>"

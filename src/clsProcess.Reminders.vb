@@ -118,8 +118,8 @@ Partial Friend Class clsProcess
     Public Function TenderwiseSummary()
         Dim strquery As String = ""
         Dim strpos As String
-        Dim dateval As String
-        Dim tenderval As String
+        Dim tenderTotal As String
+        Dim tenderName As String
         Dim dttenderall As New DataTable
         Dim Dttendnewall As DataTable
         Dim strmsg As String = ""
@@ -142,9 +142,9 @@ Partial Friend Class clsProcess
                     ' Column 0 is the date, so the loop starts at 1. With Cash=500 and Card null,
                     ' this yields "Cash : 500 :: Card : 0 :: ".
                     For index = 1 To dttenderall.Rows(i).Table.Columns.Count - 1
-                        tenderval = dttenderall.Rows(i).Table.Columns(index).ColumnName
-                        dateval = IIf(IsDBNull(dttenderall.Rows(i).Item(tenderval)), "0", dttenderall.Rows(i).Item(tenderval))
-                        strpos = strpos & tenderval & " : " & dateval & " :" & ": "
+                        tenderName = dttenderall.Rows(i).Table.Columns(index).ColumnName
+                        tenderTotal = IIf(IsDBNull(dttenderall.Rows(i).Item(tenderName)), "0", dttenderall.Rows(i).Item(tenderName))
+                        strpos = strpos & tenderName & " : " & tenderTotal & " :" & ": "
                     Next
                 Next
             ElseIf PRODUCTCODE = 1 Then
@@ -235,7 +235,7 @@ Partial Friend Class clsProcess
             fdate = ""
             tdate = Date.Now.Date.ToString("yyyy-MM-dd")
             If PRODUCTCODE = 5 Then
-                strpos = CType(" select mih_item_code as code, ", String)
+                strpos = " select mih_item_code as code, "
                 strpos += " convert(decimal(10,2),isnull(sum(mbd_item_rate*mbd_item_qty/mbd_item_unit),0)) as prodvalue,"
                 strpos += " convert(decimal(10, 2), IsNull(Sum(mbd_item_qty / mbd_item_unit), 0)) As prodqty"
                 strpos += " From med_item_hdr, med_bill_dtl, med_bill_hdr "
@@ -259,7 +259,7 @@ Partial Friend Class clsProcess
             prodcodes = Mid(prodcodes, 1, Len(prodcodes) - 3)
             msg = ""
             msg = msg & "<key>VALUE</key><value>" & prodcodes & "</value>"
-            xmldoc = CType("<sms>" & "<type>" & "101" & "</type>" & "<attributeValue><entry>" & msg & "</entry></attributeValue></sms>", String)
+            xmldoc = "<sms>" & "<type>" & "101" & "</type>" & "<attributeValue><entry>" & msg & "</entry></attributeValue></sms>"
             urlpath = TAserverPath & "/rest/trans/send/smsrequest?service_user_id=" & CType(CustId, String) & "&passcode=" + PassCode + "&orderno=" + OrdNo
             If Not ((CustId = 0) Or (PassCode = "") Or (OrdNo = "")) Then
                 Dim statuss As String
@@ -356,10 +356,10 @@ Partial Friend Class clsProcess
                                 "(convert(varchar(17),DATEADD(minute, -30, b.tatd_app_begintime),113)=convert(varchar(17),getdate(),113))"
                     dtAppId = SQLCONN.GetDataTable(strAppPk, Nothing)
                     For index As Integer = 0 To dtAppId.Rows.Count - 1
-                        Dim CustCode As String
+                        Dim ticketKey As String
                         GetCustomerName = Trim(dtAppId.Rows(index).Item("tath_customer_name") & "")
-                        ' CustCode holds the ticket key, and that value is sent as CONTACT_NAME.
-                        CustCode = Val(dtAppId.Rows(index).Item("tath_ticket_pk") & "")
+                        ' The ticket key, not a customer code, is sent as CONTACT_NAME.
+                        ticketKey = Val(dtAppId.Rows(index).Item("tath_ticket_pk") & "")
                         GetAppId = Val(dtAppId.Rows(index).Item("tatd_id") & "")
                         GetDuration = Trim(dtAppId.Rows(index).Item("tatd_app_duration") & "")
                         ' The formatted string is converted back to a Date under Option Strict
@@ -377,7 +377,7 @@ Partial Friend Class clsProcess
                         ' chkAppId is set to 0 just above, so this block runs for every row.
                         If chkAppId = 0 Then
                             dCustcontact = ""
-                            dCustcontact = dCustcontact & "<key>CONTACT_NAME</key><value>" & CustCode & "</value>"
+                            dCustcontact = dCustcontact & "<key>CONTACT_NAME</key><value>" & ticketKey & "</value>"
                             dCustcontact = dCustcontact & "<key>CONTACT_TEL</key><value>" & GetMobileNo & "</value>"
                             dCustcontact = dCustcontact & "<key>STARTTIME</key><value>" & GetTime.ToString("HH:mm") & "</value>"
                             dCustcontact = dCustcontact & "<key>DURATION</key><value>" & GetDuration & "</value>"

@@ -120,16 +120,16 @@ Partial Friend Class clsProcess
                         cnt = cnt + 1
                     Next
                 End If
-                Dim array1() As String = Split(perforval, ",")
-                For i = 0 To array1.Length - 1
-                    Dim arrval() As String = Split(tss, ",")
-                    For j = 0 To arrval.Length - 1
-                        If array1(i) <> "" And arrval(j) <> "" Then
-                            arrval(j) = Replace(arrval(j), ".", ":")
-                            If SQLCONN.GetValueFromTbl("select count(*) from TA_SCHEDULER where AS_TYPE = '" & type & "'and AS_PERFORM ='" & array1(i) & "' and AS_TIME ='" & arrval(j) & "' and  AS_ACD_ID = '" & id & "'", True, Nothing, 30) = 0 Then
-                                SQLCONN.ExecuteQry("INSERT INTO TA_SCHEDULER (AS_ACH_ID,AS_ACD_ID,AS_TYPE,AS_PERFORM,AS_ENABLED,AS_DATE,AS_TIME,AS_CMP_CODE ) VALUES('" & hdrID & "','" & id & "','" & type & "','" & array1(i) & "',1,'" & triggerdate & "','" & arrval(j) & "',1)", True, Nothing, 30000)
+                Dim performList() As String = Split(perforval, ",")
+                For i = 0 To performList.Length - 1
+                    Dim timeList() As String = Split(tss, ",")
+                    For j = 0 To timeList.Length - 1
+                        If performList(i) <> "" And timeList(j) <> "" Then
+                            timeList(j) = Replace(timeList(j), ".", ":")
+                            If SQLCONN.GetValueFromTbl("select count(*) from TA_SCHEDULER where AS_TYPE = '" & type & "'and AS_PERFORM ='" & performList(i) & "' and AS_TIME ='" & timeList(j) & "' and  AS_ACD_ID = '" & id & "'", True, Nothing, 30) = 0 Then
+                                SQLCONN.ExecuteQry("INSERT INTO TA_SCHEDULER (AS_ACH_ID,AS_ACD_ID,AS_TYPE,AS_PERFORM,AS_ENABLED,AS_DATE,AS_TIME,AS_CMP_CODE ) VALUES('" & hdrID & "','" & id & "','" & type & "','" & performList(i) & "',1,'" & triggerdate & "','" & timeList(j) & "',1)", True, Nothing, 30000)
                             Else
-                                SQLCONN.ExecuteQry("update TA_SCHEDULER set AS_ACH_ID = '" & hdrID & "',AS_TYPE = '" & type & "',AS_PERFORM ='" & array1(i) & "',AS_ENABLED = 1,AS_DATE = '" & triggerdate & "',AS_TIME ='" & arrval(j) & "',AS_CMP_CODE =1 where AS_ACD_ID = '" & id & "' and AS_TYPE = '" & type & "'and AS_PERFORM ='" & array1(i) & "' and AS_TIME ='" & arrval(j) & "'", True, Nothing, 30000)
+                                SQLCONN.ExecuteQry("update TA_SCHEDULER set AS_ACH_ID = '" & hdrID & "',AS_TYPE = '" & type & "',AS_PERFORM ='" & performList(i) & "',AS_ENABLED = 1,AS_DATE = '" & triggerdate & "',AS_TIME ='" & timeList(j) & "',AS_CMP_CODE =1 where AS_ACD_ID = '" & id & "' and AS_TYPE = '" & type & "'and AS_PERFORM ='" & performList(i) & "' and AS_TIME ='" & timeList(j) & "'", True, Nothing, 30000)
                             End If
                         End If
                     Next

@@ -19,31 +19,31 @@ Partial Friend Class clsProcess
         Dim resamt As Double
         Dim SXMLOUT As String
         Dim large As Boolean
-        fromTab = "" : whereCond = "" : audDB = "" : SREQ = "" : large = True : Dim dDtlSQL As String = ""
+        fromTab = "" : whereCond = "" : audDB = "" : SREQ = "" : large = True : Dim amountCaption As String = ""
         CommonVariable.alertsxmlstr = ""
         Try
-            If Val("" & dtlCode & "") = 30 Then
+            If dtlCode = 30 Then
                 CreateAccObject()
                 resamt = CommonVariable.AccountsDLL.GetRecdPaidAmount(1, Now.Date, "R", "", "", 0)
-                dDtlSQL = "AMOUNT"
+                amountCaption = "AMOUNT"
 
-            ElseIf Val("" & dtlCode & "") = 31 Then
+            ElseIf dtlCode = 31 Then
                 CreateAccObject()
                 resamt = CommonVariable.AccountsDLL.GetRecdPaidAmount(1, Now.Date, "P", "", "", 0)
-                dDtlSQL = "AMOUNT"
-            ElseIf Val("" & dtlCode & "") = 5001 Then
+                amountCaption = "AMOUNT"
+            ElseIf dtlCode = 5001 Then
                 CreateAccObject()
                 resamt = Val(CommonVariable.AccountsDLL.GetGroupBalance(13, Now.Date)) * -1
-                dDtlSQL = "AMOUNT"
-            ElseIf Val("" & dtlCode & "") = 5002 Then
+                amountCaption = "AMOUNT"
+            ElseIf dtlCode = 5002 Then
                 CreateAccObject()
                 resamt = Val(CommonVariable.AccountsDLL.GetGroupBalance(12, Now.Date)) * -1
-                dDtlSQL = "AMOUNT"
-            ElseIf Val("" & dtlCode & "") = 5003 Then
+                amountCaption = "AMOUNT"
+            ElseIf dtlCode = 5003 Then
                 CreateAccObject()
                 resamt = CommonVariable.AccountsDLL.GetRecdPaidAmount(1, Now.Date, "E", "", "", 0)
-                dDtlSQL = "AMOUNT"
-            ElseIf Val("" & dtlCode & "") = 5004 Then
+                amountCaption = "AMOUNT"
+            ElseIf dtlCode = 5004 Then
                 Return sendAllPartyOutstndOverview(SH_ID, schedulerID)
             Else
                 ' If no ALERT_QRY_EXEC row matches, resamt stays 0 and the key sent is an empty
@@ -51,7 +51,7 @@ Partial Friend Class clsProcess
                 paramTable = CommonVariable.SQLCONN.GetDataTable("Select * from ALERT_QRY_EXEC where AQE_ACD_ID=" & Val("" & dtlCode & "") & " and   AQE_PRODUCT_ID = " & CommonVariable.PRODUCTCODE)
                 If paramTable.Rows.Count > 0 Then
                     paramName = Trim(paramTable.Rows(0).Item("AQE_COLUMN_NAME"))
-                    dDtlSQL = Trim(paramTable.Rows(0).Item("AQE_COLUMN_CAPTION"))
+                    amountCaption = Trim(paramTable.Rows(0).Item("AQE_COLUMN_CAPTION"))
                     fromTab = Trim(paramTable.Rows(0).Item("AQE_FROM_TAB"))
                     whereCond = Trim(paramTable.Rows(0).Item("AQE_WHERE_COND"))
                     ' Only AQE_AUD_DB is checked for DBNull. When it is set, the table is
@@ -106,7 +106,7 @@ Partial Friend Class clsProcess
 
             ' The detail code is sent as the type, and the upper-cased caption is the single key
             ' for the amount.
-            Dim GXML As String = "<sms><type>" & dtlCode & "</type>" & "<attributeValue><entry><key>" & UCase(dDtlSQL) & "</key><value>" & resamt & "</value></entry></attributeValue></sms>"
+            Dim GXML As String = "<sms><type>" & dtlCode & "</type>" & "<attributeValue><entry><key>" & UCase(amountCaption) & "</key><value>" & resamt & "</value></entry></attributeValue></sms>"
             Dim path As String
             ' Nothing is sent unless the customer id, passcode and order number are all set, and
             ' in that case the function returns False.
@@ -132,7 +132,6 @@ Partial Friend Class clsProcess
 
                 CommonVariable.cmn_xd.LoadXml(SXMLOUT)
                 If getXMLValue("status") = "success" Then
-                    CreateTrigger = True
                     CreateTrigger = True
                     Return True
                 ElseIf getXMLValue("status") = "failed" Then
