@@ -4,7 +4,7 @@ Partial Class frmEmail
     Friend WithEvents TabC As Infragistics.Win.UltraWinTabControl.UltraTabControl
     Friend WithEvents UltraTabSharedControlsPage1 As Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage
     Friend WithEvents UltraTabPageControl5 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
-    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents cmdSchClose As System.Windows.Forms.Button
     Friend WithEvents UgScheduler As Infragistics.Win.UltraWinGrid.UltraGrid
     Friend WithEvents cmdaddsch As System.Windows.Forms.Button
     Friend WithEvents Entrypanel As System.Windows.Forms.Panel
@@ -54,15 +54,15 @@ Partial Class frmEmail
     Friend WithEvents chkEmpSel As System.Windows.Forms.CheckBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents cmdEmpClose As System.Windows.Forms.Button
     Friend WithEvents cmdEmpMap As System.Windows.Forms.Button
     Friend WithEvents ugAlert As Infragistics.Win.UltraWinGrid.UltraGrid
     Friend WithEvents ugEmp As Infragistics.Win.UltraWinGrid.UltraGrid
     Friend WithEvents UltraTabPageControl10 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
     Friend WithEvents chkEventSel As System.Windows.Forms.CheckBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents Button3 As System.Windows.Forms.Button
-    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents cmdEventClose As System.Windows.Forms.Button
+    Friend WithEvents cmdEventSave As System.Windows.Forms.Button
     Friend WithEvents ugEnableAlert As Infragistics.Win.UltraWinGrid.UltraGrid
     Friend WithEvents chkEnable As System.Windows.Forms.CheckBox
     Friend WithEvents lblEmail As System.Windows.Forms.Label

@@ -128,14 +128,14 @@ Partial Class frmEmail
         Me.UltraTabPageControl10 = New Infragistics.Win.UltraWinTabControl.UltraTabPageControl
         Me.chkEventSel = New System.Windows.Forms.CheckBox
         Me.Label2 = New System.Windows.Forms.Label
-        Me.Button3 = New System.Windows.Forms.Button
-        Me.Button4 = New System.Windows.Forms.Button
+        Me.cmdEventClose = New System.Windows.Forms.Button
+        Me.cmdEventSave = New System.Windows.Forms.Button
         Me.ugEnableAlert = New Infragistics.Win.UltraWinGrid.UltraGrid
         Me.UltraTabPageControl9 = New Infragistics.Win.UltraWinTabControl.UltraTabPageControl
         Me.chkEmpSel = New System.Windows.Forms.CheckBox
         Me.Label3 = New System.Windows.Forms.Label
         Me.Label7 = New System.Windows.Forms.Label
-        Me.Button2 = New System.Windows.Forms.Button
+        Me.cmdEmpClose = New System.Windows.Forms.Button
         Me.cmdEmpMap = New System.Windows.Forms.Button
         Me.ugAlert = New Infragistics.Win.UltraWinGrid.UltraGrid
         Me.ugEmp = New Infragistics.Win.UltraWinGrid.UltraGrid
@@ -177,7 +177,7 @@ Partial Class frmEmail
         Me.cmbReportName = New System.Windows.Forms.ComboBox
         Me.cmbDays = New System.Windows.Forms.CheckedListBox
         Me.cmdaddsch = New System.Windows.Forms.Button
-        Me.Button5 = New System.Windows.Forms.Button
+        Me.cmdSchClose = New System.Windows.Forms.Button
         Me.cmbTime = New System.Windows.Forms.CheckedListBox
         Me.TabC = New Infragistics.Win.UltraWinTabControl.UltraTabControl
         Me.UltraTabSharedControlsPage1 = New Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage
@@ -438,8 +438,8 @@ Partial Class frmEmail
         '
         Me.UltraTabPageControl10.Controls.Add(Me.chkEventSel)
         Me.UltraTabPageControl10.Controls.Add(Me.Label2)
-        Me.UltraTabPageControl10.Controls.Add(Me.Button3)
-        Me.UltraTabPageControl10.Controls.Add(Me.Button4)
+        Me.UltraTabPageControl10.Controls.Add(Me.cmdEventClose)
+        Me.UltraTabPageControl10.Controls.Add(Me.cmdEventSave)
         Me.UltraTabPageControl10.Controls.Add(Me.ugEnableAlert)
         Me.UltraTabPageControl10.Location = New System.Drawing.Point(-10000, -10000)
         Me.UltraTabPageControl10.Name = "UltraTabPageControl10"
@@ -469,25 +469,25 @@ Partial Class frmEmail
         Me.Label2.Text = "Select All"
         Me.Label2.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'Button3
+        'cmdEventClose
         '
-        Me.Button3.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button3.Location = New System.Drawing.Point(700, 486)
-        Me.Button3.Name = "Button3"
-        Me.Button3.Size = New System.Drawing.Size(94, 27)
-        Me.Button3.TabIndex = 6
-        Me.Button3.Text = "Close"
-        Me.Button3.UseVisualStyleBackColor = True
+        Me.cmdEventClose.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEventClose.Location = New System.Drawing.Point(700, 486)
+        Me.cmdEventClose.Name = "cmdEventClose"
+        Me.cmdEventClose.Size = New System.Drawing.Size(94, 27)
+        Me.cmdEventClose.TabIndex = 6
+        Me.cmdEventClose.Text = "Close"
+        Me.cmdEventClose.UseVisualStyleBackColor = True
         '
-        'Button4
+        'cmdEventSave
         '
-        Me.Button4.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button4.Location = New System.Drawing.Point(595, 486)
-        Me.Button4.Name = "Button4"
-        Me.Button4.Size = New System.Drawing.Size(94, 27)
-        Me.Button4.TabIndex = 4
-        Me.Button4.Text = "Save"
-        Me.Button4.UseVisualStyleBackColor = True
+        Me.cmdEventSave.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEventSave.Location = New System.Drawing.Point(595, 486)
+        Me.cmdEventSave.Name = "cmdEventSave"
+        Me.cmdEventSave.Size = New System.Drawing.Size(94, 27)
+        Me.cmdEventSave.TabIndex = 4
+        Me.cmdEventSave.Text = "Save"
+        Me.cmdEventSave.UseVisualStyleBackColor = True
         '
         'ugEnableAlert
         '
@@ -560,7 +560,7 @@ Partial Class frmEmail
         Me.UltraTabPageControl9.Controls.Add(Me.chkEmpSel)
         Me.UltraTabPageControl9.Controls.Add(Me.Label3)
         Me.UltraTabPageControl9.Controls.Add(Me.Label7)
-        Me.UltraTabPageControl9.Controls.Add(Me.Button2)
+        Me.UltraTabPageControl9.Controls.Add(Me.cmdEmpClose)
         Me.UltraTabPageControl9.Controls.Add(Me.cmdEmpMap)
         Me.UltraTabPageControl9.Controls.Add(Me.ugAlert)
         Me.UltraTabPageControl9.Controls.Add(Me.ugEmp)
@@ -602,15 +602,15 @@ Partial Class frmEmail
         Me.Label7.TabIndex = 18
         Me.Label7.Text = "* Valid E-mail id is mandatory for customising Employee Events."
         '
-        'Button2
+        'cmdEmpClose
         '
-        Me.Button2.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button2.Location = New System.Drawing.Point(700, 486)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(94, 27)
-        Me.Button2.TabIndex = 17
-        Me.Button2.Text = "Close"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.cmdEmpClose.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEmpClose.Location = New System.Drawing.Point(700, 486)
+        Me.cmdEmpClose.Name = "cmdEmpClose"
+        Me.cmdEmpClose.Size = New System.Drawing.Size(94, 27)
+        Me.cmdEmpClose.TabIndex = 17
+        Me.cmdEmpClose.Text = "Close"
+        Me.cmdEmpClose.UseVisualStyleBackColor = True
         '
         'cmdEmpMap
         '
@@ -1078,7 +1078,7 @@ Partial Class frmEmail
         Me.UltraTabPageControl5.Controls.Add(Me.UgScheduler)
         Me.UltraTabPageControl5.Controls.Add(Me.Entrypanel)
         Me.UltraTabPageControl5.Controls.Add(Me.cmdaddsch)
-        Me.UltraTabPageControl5.Controls.Add(Me.Button5)
+        Me.UltraTabPageControl5.Controls.Add(Me.cmdSchClose)
         Me.UltraTabPageControl5.Controls.Add(Me.cmbTime)
         Me.UltraTabPageControl5.Location = New System.Drawing.Point(-10000, -10000)
         Me.UltraTabPageControl5.Name = "UltraTabPageControl5"
@@ -1354,15 +1354,15 @@ Partial Class frmEmail
         Me.cmdaddsch.Text = "Add"
         Me.cmdaddsch.UseVisualStyleBackColor = True
         '
-        'Button5
+        'cmdSchClose
         '
-        Me.Button5.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button5.Location = New System.Drawing.Point(705, 530)
-        Me.Button5.Name = "Button5"
-        Me.Button5.Size = New System.Drawing.Size(94, 27)
-        Me.Button5.TabIndex = 7
-        Me.Button5.Text = "Close"
-        Me.Button5.UseVisualStyleBackColor = True
+        Me.cmdSchClose.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdSchClose.Location = New System.Drawing.Point(705, 530)
+        Me.cmdSchClose.Name = "cmdSchClose"
+        Me.cmdSchClose.Size = New System.Drawing.Size(94, 27)
+        Me.cmdSchClose.TabIndex = 7
+        Me.cmdSchClose.Text = "Close"
+        Me.cmdSchClose.UseVisualStyleBackColor = True
         '
         'cmbTime
         '

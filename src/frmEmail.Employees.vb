@@ -62,11 +62,11 @@ Partial Public Class frmEmail
             pTable = SQLCONN.GetDataTable("select acd_id,Acd_description as EmailAlert,acd_tag from TA_EMail_Alerts inner join alert_config_dtl" &
                                           " on TEA_alert_id= acd_id where  TEA_Type ='E' order by emailalert", Nothing)
 
-            For aa As Integer = 0 To pTable.Rows.Count - 1
+            For i As Integer = 0 To pTable.Rows.Count - 1
                 NewRowEdit = pTable2.NewRow
-                NewRowEdit(0) = pTable.Rows(aa)("acd_id")
-                NewRowEdit(1) = pTable.Rows(aa)("EmailAlert")
-                NewRowEdit(2) = pTable.Rows(aa)("acd_tag")
+                NewRowEdit(0) = pTable.Rows(i)("acd_id")
+                NewRowEdit(1) = pTable.Rows(i)("EmailAlert")
+                NewRowEdit(2) = pTable.Rows(i)("acd_tag")
                 If SQLCONN.GetValueFromTbl("select count(*) from TA_Emp_EMailAlert where TEE_Emp_id ='" & id & "' and  tee_alert_id='" & NewRowEdit(0) & "'", True, Nothing, 30) <> 0 Then
                     NewRowEdit(3) = True
                 Else
@@ -157,7 +157,6 @@ Partial Public Class frmEmail
     End Sub
     Private Sub cmdEmpMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEmpMap.Click
         Dim i As Integer
-        Dim INCST As String
         Dim J, cnt As Integer
         cnt = 0
         Try
@@ -166,9 +165,8 @@ Partial Public Class frmEmail
                 ' An alert ticked for this employee is turned on. One left unticked keeps its
                 ' status, since other employees may still have it.
                 If ugAlert.Rows(J).Cells("Active").Value = True Then
-                    INCST = "Y"
                     cnt = cnt + 1
-                    SQLCONN.ExecuteQry("update TA_EMail_Alerts set TEA_Active_sts ='" & INCST & "' where TEA_Alert_ID=" & ugAlert.Rows(J).Cells("Id").Value & "", True, Nothing, 30000)
+                    SQLCONN.ExecuteQry("update TA_EMail_Alerts set TEA_Active_sts ='Y' where TEA_Alert_ID=" & ugAlert.Rows(J).Cells("Id").Value & "", True, Nothing, 30000)
                 End If
             Next
             If cnt = ugAlert.Rows.Count Then
@@ -219,7 +217,7 @@ Partial Public Class frmEmail
         Try
             saveEmployeeEmailid = True
             If Not ugEmp.Rows(row).Cells(2).Text = "" Then
-                If Not emailaddresscheck(ugEmp.Rows(row).Cells(2).Text.ToString) Then
+                If Not emailaddresscheck(ugEmp.Rows(row).Cells(2).Text) Then
                     MsgBox("Invalid Email id for : " & ugEmp.Rows(row).Cells(1).Text & "!", MsgBoxStyle.Critical, Me.Text)
                     ugAlert.Enabled = False
                     saveEmployeeEmailid = False
@@ -275,7 +273,7 @@ Partial Public Class frmEmail
                 End If
             ElseIf e.Tab.Index = 3 Then
                 LoadEmailAlerts()
-                Data(ItemSelected)
+                LoadTagsAndTemplate(ItemSelected)
                 RTsign.Text = SQLCONN.GetValueFromTbl("select isnull(TAS_EMAIL_Sign,'') from TA_Active_Sts", True, Nothing, 30)
             End If
 
@@ -337,7 +335,7 @@ Partial Public Class frmEmail
     End Sub
 
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub cmdEmpClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEmpClose.Click
         Me.Close()
 
     End Sub
@@ -369,11 +367,11 @@ Partial Public Class frmEmail
         End With
     End Sub
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+    Private Sub cmdSchClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSchClose.Click
         Me.Close()
 
     End Sub
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub cmdEventClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEventClose.Click
         Me.Close()
 
     End Sub

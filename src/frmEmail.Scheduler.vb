@@ -41,7 +41,7 @@ Partial Public Class frmEmail
             UGMain1.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode, False, False)
         End If
     End Sub
-    Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
+    Private Sub cmdEventSave_Click(sender As System.Object, e As System.EventArgs) Handles cmdEventSave.Click
         Dim n, i As Integer
         Dim AlertStatus As String
         n = 0
@@ -179,7 +179,7 @@ Partial Public Class frmEmail
             .Bands(0).Columns(4).Width = 100
             .Bands(0).Columns(5).Width = 100
             .Bands(0).Columns(6).Width = 100
-            .Bands(0).Columns(7).Width = 100  ''new added
+            .Bands(0).Columns(7).Width = 100
             .Bands(0).Columns(1).CellActivation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
             .Bands(0).Columns(2).CellActivation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
             .Bands(0).Columns(3).CellActivation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
@@ -301,7 +301,7 @@ Partial Public Class frmEmail
 
                     ' The time uses the 24-hour format, so 2:05 PM becomes "14:05". The same
                     ' string goes into both TA_REP_SCH_TIME and TA_REP_SCHEDULER.
-                    SchTime = Format(Timepicker.Value, "HH:mm").ToString
+                    SchTime = Format(Timepicker.Value, "HH:mm")
 
                     ' New schedules are always stored with TRS_STATUS 1, meaning active. The new
                     ' schedule's ID is the identity the database gives its row, read in the same

@@ -229,8 +229,7 @@ Partial Public Class frmEmail
     End Sub
     Private Function emailaddresscheck(ByVal emailaddress As String) As Boolean
         Dim pattern As String = "^[a-zA-Z][\w\.-]*[a-zA-Z0-9]@[a-zA-Z0-9][\w\.-]*[a-zA-Z0-9]\.[a-zA-Z][a-zA-Z\.]*[a-zA-Z]$"
-        Dim emailAddressMatch As Match = Regex.Match(emailaddress, pattern)
-        If emailAddressMatch.Success Then
+        If Regex.Match(emailaddress, pattern).Success Then
             emailaddresscheck = True
         Else
             emailaddresscheck = False
@@ -318,9 +317,9 @@ Partial Public Class frmEmail
         ' This also fires when LoadEmailAlerts sets SelectedIndex to 0, so the first alert's tags
         ' and template load right after the list is filled.
         ItemSelected = CType(cmbEmailAlert.SelectedItem, ValueDescriptionPair).Value
-        Data(ItemSelected)
+        LoadTagsAndTemplate(ItemSelected)
     End Sub
-    Public Sub Data(Alertid As Integer)
+    Public Sub LoadTagsAndTemplate(Alertid As Integer)
         Dim dt As New DataTable
         Dim dtview As New DataTable
         ' Tags come back upper-cased and are limited to the current PRODUCTCODE and this alert.
@@ -349,27 +348,26 @@ Partial Public Class frmEmail
 
 
     Private Sub UGDATATAG_InitializeLayout(sender As Object, e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles UGDATATAG.InitializeLayout
-        ' Inside this method, UGDATATAG names the grid's layout, not the grid field.
-        Dim UGDATATAG As Infragistics.Win.UltraWinGrid.UltraGridLayout = Me.UGDATATAG.DisplayLayout
-        UGDATATAG.GroupByBox.Hidden = True
-        UGDATATAG.Bands(0).Columns(1).Width = 199
-        UGDATATAG.Bands(0).Columns(0).Hidden = True
-        UGDATATAG.Bands(0).Columns(2).Hidden = True
-        UGDATATAG.Appearance.FontData.Name = "Vardana"
-        UGDATATAG.Appearance.FontData.SizeInPoints = 9
+        Dim Layout As Infragistics.Win.UltraWinGrid.UltraGridLayout = Me.UGDATATAG.DisplayLayout
+        Layout.GroupByBox.Hidden = True
+        Layout.Bands(0).Columns(1).Width = 199
+        Layout.Bands(0).Columns(0).Hidden = True
+        Layout.Bands(0).Columns(2).Hidden = True
+        Layout.Appearance.FontData.Name = "Vardana"
+        Layout.Appearance.FontData.SizeInPoints = 9
         ' The Data Tag column is shown as buttons so that clicking one raises ClickCellButton,
         ' which inserts that tag into the template.
-        UGDATATAG.Bands(0).Columns(1).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Button
-        UGDATATAG.Bands(0).Columns(1).SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Ascending
-        UGDATATAG.Bands(0).ColumnFilters.ClearAllFilters()
+        Layout.Bands(0).Columns(1).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Button
+        Layout.Bands(0).Columns(1).SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Ascending
+        Layout.Bands(0).ColumnFilters.ClearAllFilters()
 
-        UGDATATAG.Override.HeaderAppearance.TextHAlign = Infragistics.Win.HAlign.Center
-        UGDATATAG.Override.HeaderAppearance.BackColor = System.Drawing.Color.LightBlue
-        UGDATATAG.Override.HeaderClickAction = Infragistics.Win.UltraWinGrid.HeaderClickAction.Select
-        If UGDATATAG.Rows.Count <> 0 Then
-            UGDATATAG.Rows(0).Height = 26
+        Layout.Override.HeaderAppearance.TextHAlign = Infragistics.Win.HAlign.Center
+        Layout.Override.HeaderAppearance.BackColor = System.Drawing.Color.LightBlue
+        Layout.Override.HeaderClickAction = Infragistics.Win.UltraWinGrid.HeaderClickAction.Select
+        If Layout.Rows.Count <> 0 Then
+            Layout.Rows(0).Height = 26
         End If
-        UGDATATAG.Appearance.TextVAlign = Infragistics.Win.VAlign.Middle
+        Layout.Appearance.TextVAlign = Infragistics.Win.VAlign.Middle
     End Sub
 
     Private Sub cmdTemplate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTemplate.Click

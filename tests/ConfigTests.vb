@@ -143,7 +143,7 @@ Public Class ConfigTests
                       ' Customer events: the birthday alert enabled.
                       em.Email.SelectedTab = em.Email.Tabs(1)
                       Edit(em.ugEnableAlert, 1, 3, True)
-                      OK(em.Button4)
+                      OK(em.cmdEventSave)
                       ' Employee events: the cashier's address, then the alert mapped to the cashier.
                       em.Email.SelectedTab = em.Email.Tabs(2)
                       ClickCell(em.ugEmp, 2, 2)
@@ -317,7 +317,7 @@ Public Class ConfigTests
                       em.chkEventSel.Checked = True
                       states.Add(Active(em.ugEnableAlert))
                       Edit(em.ugEnableAlert, 1, 3, False)
-                      OK(em.Button4)
+                      OK(em.cmdEventSave)
                       ' The save unticks the box, and the rows stay as they were.
                       states.Add(em.chkEventSel.Checked.ToString())
                       states.Add(Active(em.ugEnableAlert))
