@@ -35,8 +35,7 @@ Public Module Main
 
         If prs.Length < 2 Then
             Application.EnableVisualStyles()
-            Dim newFrmRDMS As New WindowsApplication1.RunTimeFrm
-            Application.Run(newFrmRDMS)
+            Application.Run(New WindowsApplication1.RunTimeFrm)
         Else
             End
         End If

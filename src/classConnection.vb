@@ -126,8 +126,7 @@ ByVal lpExitCode As Long) As Long
 
     Friend Function GetDataView(ByVal strQry As String) As DataView
         Try
-            Dim dv As New DataView(GetDataTable(strQry))
-            Return dv
+            Return New DataView(GetDataTable(strQry))
         Catch ex As Exception
             MsgBox("GetDataTable : " & ex.Message)
             GetDataView = Nothing
@@ -215,7 +214,6 @@ ByVal lpExitCode As Long) As Long
 
                 cmdSp.Connection = SQLCONN
             End If
-            Dim objCmdPararmeter As New SqlClient.SqlCommand
             cmdSp.CommandType = CommandType.StoredProcedure
             cmdSp.CommandText = Spname
             cmdSp.CommandTimeout = commandTimeout
@@ -268,15 +266,13 @@ ByVal lpExitCode As Long) As Long
     End Sub
 
     Friend Function GetDatareader(ByVal strQry As String, Optional ByVal trans As Object = Nothing) As OleDb.OleDbDataReader
-        Dim dr As OleDb.OleDbDataReader
         Dim da As Object = Nothing
         Try
             If SQLCONN.State = ConnectionState.Closed Then SQLCONN.open()
             Dim oDBCmd As Object = New OleDb.OleDbCommand(strQry, SQLCONN)
             ' The reader needs SQLCONN to stay open until the caller closes it. This method only
             ' works with the OLE DB connection.
-            dr = oDBCmd.ExecuteReader
-            GetDatareader = dr
+            GetDatareader = oDBCmd.ExecuteReader
         Catch exp As Exception
             WriteErrorLog(exp.Message, True, "clsConnection", "GetDataTable Function", True)
             GetDatareader = Nothing
@@ -288,7 +284,7 @@ ByVal lpExitCode As Long) As Long
     ''' Starts the file with a hidden window and returns True without waiting for it to exit.
     ''' Returns False when the file does not exist.
     ''' </summary>
-    Public Function ShellAndWait(ByVal ExeFullPath As String, Optional ByVal TimeOutValue As Long = 0) As Boolean
+    Public Function StartHidden(ByVal ExeFullPath As String, Optional ByVal TimeOutValue As Long = 0) As Boolean
         Try
 
             If System.IO.File.Exists(ExeFullPath) Then

@@ -8,7 +8,7 @@ Public Class clsCommonparser
     Dim alerttype As Integer
     Dim strSendSMS, strSendEmail As String
     Dim aconf As Integer
-    Dim Qry, Clsvalue As String
+    Dim Qry As String
     Dim parmqvalue As String
     Dim parmValues As Dictionary(Of String, Object)
     Dim parm1 As String
@@ -23,13 +23,11 @@ Public Class clsCommonparser
     Dim finmsg As String
 
     Sub characters(ByRef strChars As String) Implements IVBSAXContentHandler.characters
-        Dim arrdata, maxIndex
+        Dim arrdata
         Dim l As Integer = 1
         Try
-            Clsvalue = strChars
-            arrdata = Split(Clsvalue, "~~")
-            maxIndex = UBound(arrdata)
-            For l = 0 To maxIndex
+            arrdata = Split(strChars, "~~")
+            For l = 0 To UBound(arrdata)
                 If l = 0 Then
                     parm1 = arrdata(l)
                 ElseIf l = 1 Then

@@ -61,7 +61,7 @@ Partial Friend Class clsProcess
                                 Shell("""" & CommonVariable.STR_MYAPP_PATH & "\showAlert.exe"" ""The username and passcode did not match so please configure TACC service again."" "" EvveVo TACC "" 1 1", AppWinStyle.MinimizedFocus)
                             End If
                         Else
-                            ErrorHandler.WriteErrorLog(serverstatus.ToString.ToLower, True, "frmRegister", "cmdLogin_Click", False, "")
+                            ErrorHandler.WriteErrorLog(serverstatus.ToString.ToLower, True, "frmRegister", "cmdRegister_Click", False, "")
                         End If
 
                         ' Leaving here skips the run-mode block, so neither the single-instance
@@ -81,7 +81,7 @@ Partial Friend Class clsProcess
                             CommonVariable.cmn_xd.LoadXml(serverstatus)
                             message = CommonVariable.clsprs.getXMLValue("message")
 
-                            ErrorHandler.WriteErrorLog(message, True, "frmRegister", "cmdLogin_Click", False, "")
+                            ErrorHandler.WriteErrorLog(message, True, "frmRegister", "cmdRegister_Click", False, "")
                             End
                         End If
                     Else
@@ -100,7 +100,7 @@ Partial Friend Class clsProcess
 
                         Else
                             message = CommonVariable.clsprs.getXMLValue("message")
-                            ErrorHandler.WriteErrorLog(message, True, "frmRegister", "cmdLogin_Click", False, "")
+                            ErrorHandler.WriteErrorLog(message, True, "frmRegister", "cmdRegister_Click", False, "")
                             End
                         End If
                     ElseIf CommonVariable.clsprs.getXMLValue("status") = "success" Then

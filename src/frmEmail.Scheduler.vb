@@ -69,7 +69,7 @@ Partial Public Class frmEmail
             End If
             MsgBox("Configuration Saved successfully", MsgBoxStyle.Information, Me.Text)
         Catch ex As Exception
-            WriteErrorLog(ex.Message, True, "frmEmail", "Button4_Click")
+            WriteErrorLog(ex.Message, True, "frmEmail", "cmdEventSave_Click")
         End Try
     End Sub
     Private Sub chkEnable_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEnable.CheckedChanged

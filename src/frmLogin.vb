@@ -48,7 +48,7 @@ Public Class frmLogin
                 extrapara = ""
             End If
 
-            Dim pass As String = CommonVariable.Md5Obj.DigestStrToHexStr(PasswordTextBox.Text.ToString)
+            Dim pass As String = CommonVariable.Md5Obj.DigestStrToHexStr(PasswordTextBox.Text)
             Dim data As Integer = SQLCONN.GetValueFromTbl("select count(*) from  rsm_employee_master where rem_emp_userid='" & UsernameTextBox.Text.Replace("'", "''") & "' and rem_emp_password='" & pass & "'" & extrapara, True, Nothing, 30)
 
             If data = 0 Then

@@ -22,7 +22,7 @@ Partial Class frmRegister
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.cmdLogin = New System.Windows.Forms.Button
+        Me.cmdRegister = New System.Windows.Forms.Button
         Me.Rb_buynow = New System.Windows.Forms.RadioButton
         Me.Rb_ExistingCust = New System.Windows.Forms.RadioButton
         Me.Pnlexisting = New System.Windows.Forms.Panel
@@ -32,15 +32,15 @@ Partial Class frmRegister
         Me.Pnlexisting.SuspendLayout()
         Me.SuspendLayout()
         '
-        'cmdLogin
+        'cmdRegister
         '
-        Me.cmdLogin.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.cmdLogin.Location = New System.Drawing.Point(405, 128)
-        Me.cmdLogin.Name = "cmdLogin"
-        Me.cmdLogin.Size = New System.Drawing.Size(79, 24)
-        Me.cmdLogin.TabIndex = 0
-        Me.cmdLogin.Text = "Register"
-        Me.cmdLogin.UseVisualStyleBackColor = True
+        Me.cmdRegister.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdRegister.Location = New System.Drawing.Point(405, 128)
+        Me.cmdRegister.Name = "cmdRegister"
+        Me.cmdRegister.Size = New System.Drawing.Size(79, 24)
+        Me.cmdRegister.TabIndex = 0
+        Me.cmdRegister.Text = "Register"
+        Me.cmdRegister.UseVisualStyleBackColor = True
         '
         'Rb_buynow
         '
@@ -106,7 +106,7 @@ Partial Class frmRegister
         '
         'frmRegister
         '
-        Me.AcceptButton = Me.cmdLogin
+        Me.AcceptButton = Me.cmdRegister
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.LightSteelBlue
@@ -115,7 +115,7 @@ Partial Class frmRegister
         Me.Controls.Add(Me.Pnlexisting)
         Me.Controls.Add(Me.Rb_ExistingCust)
         Me.Controls.Add(Me.Rb_buynow)
-        Me.Controls.Add(Me.cmdLogin)
+        Me.Controls.Add(Me.cmdRegister)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -129,7 +129,7 @@ Partial Class frmRegister
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents cmdLogin As System.Windows.Forms.Button
+    Friend WithEvents cmdRegister As System.Windows.Forms.Button
     Friend WithEvents Rb_buynow As System.Windows.Forms.RadioButton
     Friend WithEvents Rb_ExistingCust As System.Windows.Forms.RadioButton
     Friend WithEvents Pnlexisting As System.Windows.Forms.Panel

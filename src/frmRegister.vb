@@ -25,7 +25,7 @@ Public Class frmRegister
         Me.CenterToScreen()
         Me.Focus()
     End Sub
-    Private Sub cmdLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLogin.Click
+    Private Sub cmdRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRegister.Click
         Dim results As String, serviceMsg As String
         Try
             ' The form is hidden first. Only an empty email under the existing-customer option
@@ -38,7 +38,7 @@ Public Class frmRegister
             End If
 
             If Rb_buynow.Checked = True Then
-                Me.cmdLogin.Enabled = False
+                Me.cmdRegister.Enabled = False
                 ' This opens the purchase page with the shop's identity values and fixed product
                 ' parameters. Nothing is sent to the alert server on this path.
                 NavigateWebURL(CommonVariable.StorePath & "/alert/register.php?idendity=" & CommonVariable.identity & "&eidendity=" & CommonVariable.eidentity & "&pfamily_code=604-05.0&buyproduct=alert", "default")
@@ -48,7 +48,7 @@ Public Class frmRegister
                 CommonVariable.checkmode = "NEW"
                 Me.Close()
             ElseIf Rb_ExistingCust.Checked = True Then
-                Me.cmdLogin.Enabled = False
+                Me.cmdRegister.Enabled = False
                 CommonVariable.OrdNo = CommonVariable.OrdNo
 
                 ' An OrderNo longer than five characters replaces OrdNo. A shorter one leaves
@@ -69,17 +69,17 @@ Public Class frmRegister
 
                 ' Text starting with "error" is logged and never parsed as XML. The form then
                 ' stays as it is.
-                If results.ToString.StartsWith("error") Then
+                If results.StartsWith("error") Then
                     CommonVariable.IsserverActive = False
-                    ErrorHandler.WriteErrorLog(results.ToString.ToLower, True, "frmRegister", "cmdLogin_Click", False, "")
+                    ErrorHandler.WriteErrorLog(results.ToLower, True, "frmRegister", "cmdRegister_Click", False, "")
                     Exit Sub
                 End If
                 ' A response containing "not active" logs the server message and ends the process.
-                If (results.ToString.Contains("not active")) Then
+                If (results.Contains("not active")) Then
                     CommonVariable.IsserverActive = False
                     CommonVariable.cmn_xd.LoadXml(results)
                     serviceMsg = clsprs.getXMLValue("message")
-                    ErrorHandler.WriteErrorLog(serviceMsg, True, "frmRegister", "cmdLogin_Click", False, "")
+                    ErrorHandler.WriteErrorLog(serviceMsg, True, "frmRegister", "cmdRegister_Click", False, "")
                     End
                 Else
                     CommonVariable.IsserverActive = True
@@ -92,7 +92,7 @@ Public Class frmRegister
                 If clsprs.getXMLValue("status") = "error" Then
                     CommonVariable.IsserverActive = False
                     serviceMsg = clsprs.getXMLValue("message")
-                    ErrorHandler.WriteErrorLog(serviceMsg, True, "frmRegister", "cmdLogin_Click", False, "")
+                    ErrorHandler.WriteErrorLog(serviceMsg, True, "frmRegister", "cmdRegister_Click", False, "")
                     End
                 ElseIf clsprs.getXMLValue("status") = "success" Then
                     ' The value converts implicitly to Integer. Non-numeric text throws and is
@@ -102,7 +102,7 @@ Public Class frmRegister
                     clsprs.StoreServiceUserID(serviceID, txtUserName.Text, Pass)
                     ' Settings are downloaded only after the credentials have been stored.
                     clsprs.downloadsetting(CommonVariable.CustId, True, "B", False, Me, False)
-                    Me.cmdLogin.Enabled = True
+                    Me.cmdRegister.Enabled = True
                     CommonVariable.RunMode = "ACTIVENEW"
                     OtherMethods.showAlert("Registration process completed.")
                     AddToStartUp()
@@ -129,9 +129,9 @@ Public Class frmRegister
             ' A "Class not registered" error is logged with browser-setup guidance. Any other
             ' error is logged with its own message.
             If InStr(ex.Message, "Class not registered", vbBinaryCompare) Then
-                ErrorHandler.WriteErrorLog("Default Web browser is not configured properly. Kindly follow the below instruction .   If your using Windows 7\8 operating system, Goto control panel\Default programs>> configure your default browser.", True, "frmRegister", "cmdLogin_Click", False, "")
+                ErrorHandler.WriteErrorLog("Default Web browser is not configured properly. Kindly follow the below instruction .   If your using Windows 7\8 operating system, Goto control panel\Default programs>> configure your default browser.", True, "frmRegister", "cmdRegister_Click", False, "")
             Else
-                ErrorHandler.WriteErrorLog(ex.Message, True, "frmRegister", "cmdLogin_Click", True, "")
+                ErrorHandler.WriteErrorLog(ex.Message, True, "frmRegister", "cmdRegister_Click", True, "")
             End If
         End Try
     End Sub

@@ -22,7 +22,7 @@ Module modApplicationPropertyInit_dotNet
         'Dont delete this file
 
 
-        Dim strprodInfo As String = Trim(FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).CompanyName)
+        Dim companyName As String = Trim(FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).CompanyName)
         Dim strPrefix As String = ""
         Dim dealerPrdName As String = ""
         Select Case propProdName.ToString.ToUpper
@@ -43,7 +43,7 @@ Module modApplicationPropertyInit_dotNet
                 dealerPrdName = ""
         End Select
 
-        objAP = CreateObject("AppProp" & strPrefix & strprodInfo & ".clsInit")
+        objAP = CreateObject("AppProp" & strPrefix & companyName & ".clsInit")
         objAP.Class_Initialize()
         If objAP.IsDealerShipProgram Then
             OverRideDealerinfo(dealerPrdName)
@@ -87,27 +87,27 @@ Module modApplicationPropertyInit_dotNet
         Dim web_site As String
         Dim httpLink As String
         Dim strShrtName As String
-        Dim strprodInfo As String = Trim(FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).CompanyName)
+        Dim companyName As String = Trim(FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).CompanyName)
 
         If pname = "" Then
             strauth = prodpath & "\auth.cfg"
         ElseIf pname = "RPOS7" Then
-            regKey = Registry.CurrentUser.OpenSubKey("Software\" & strprodInfo, True)
+            regKey = Registry.CurrentUser.OpenSubKey("Software\" & companyName, True)
             If regKey IsNot Nothing Then
                 strauth = regKey.GetValue(pname & "PATH") & "\auth.cfg"
             End If
         ElseIf pname = "RPOS6" Then
-            regKey = Registry.CurrentUser.OpenSubKey("Software\" & strprodInfo, True)
+            regKey = Registry.CurrentUser.OpenSubKey("Software\" & companyName, True)
             If regKey IsNot Nothing Then
                 strauth = regKey.GetValue("RPOSPATH") & "\auth.cfg"
             End If
         ElseIf pname = "NT" Then
-            regKey = Registry.CurrentUser.OpenSubKey("Software\" & strprodInfo, True)
+            regKey = Registry.CurrentUser.OpenSubKey("Software\" & companyName, True)
             If regKey IsNot Nothing Then
                 strauth = regKey.GetValue("NTPATH") & "\auth.cfg"
             End If
         ElseIf pname = "DE" Then
-            regKey = Registry.CurrentUser.OpenSubKey("Software\" & strprodInfo, True)
+            regKey = Registry.CurrentUser.OpenSubKey("Software\" & companyName, True)
             If regKey IsNot Nothing Then
                 strauth = regKey.GetValue("DEPATH") & "\auth.cfg"
             End If

@@ -81,7 +81,7 @@ Public Class StartTests
                           reg.Rb_ExistingCust.Checked = True
                           reg.txtUserName.Text = email
                       End If
-                      reg.cmdLogin.PerformClick()
+                      reg.cmdRegister.PerformClick()
                       Return True
                   End Function)
     End Sub
@@ -127,7 +127,7 @@ Public Class StartTests
                    reg.Show()
                    reg.Rb_ExistingCust.Checked = True
                    reg.txtUserName.Text = ""
-                   reg.cmdLogin.PerformClick()
+                   reg.cmdRegister.PerformClick()
                    Assert.True(reg.Visible)
                    reg.Close()
                End Sub)
