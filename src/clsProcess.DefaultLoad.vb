@@ -231,9 +231,9 @@ Partial Friend Class clsProcess
     ''' <summary>
     ''' Dtype "B" stores both downloads, "C" only event configuration and "S" only scheduler
     ''' settings. Both requests are always sent whatever Dtype is. Success alerts appear only when
-    ''' dontShowPoup is True.
+    ''' showSuccessPopup is True.
     ''' </summary>
-    Public Function downloadsetting(ByVal cust_id As Integer, ByVal issilent As Boolean, Optional ByVal Dtype As String = "B", Optional ByVal NewUpdate As Boolean = False, Optional ByVal sender As Object = Nothing, Optional ByVal dontShowPoup As Boolean = False) As Boolean
+    Public Function downloadsetting(ByVal cust_id As Integer, ByVal issilent As Boolean, Optional ByVal Dtype As String = "B", Optional ByVal NewUpdate As Boolean = False, Optional ByVal sender As Object = Nothing, Optional ByVal showSuccessPopup As Boolean = False) As Boolean
         Try
 
             Dim str_jsonOutput As String = PingTrueserver(CommonVariable.TAserverPath & "/rest/trans/download/config?service_user_id=" & cust_id & "&passcode=" & CommonVariable.PassCode & "&orderno=" & CommonVariable.OrdNo, "GET")
@@ -244,7 +244,7 @@ Partial Friend Class clsProcess
                 ' ERROR_INFO.
                 If InStr(UCase(str_jsonOutput), "ERROR_INFO") = 0 AndAlso Not str_jsonOutput.ToUpper.StartsWith("ERROR OCCURRED") Then
                     StoreSettings(str_jsonOutput)
-                    If dontShowPoup Then
+                    If showSuccessPopup Then
                         ShowAlert("Event configurations downloaded successfully", "EvveVo TACC service", Infragistics.Win.DefaultableBoolean.Default, False)
                     End If
                 Else
@@ -255,7 +255,7 @@ Partial Friend Class clsProcess
 
                 If InStr(UCase(str_JsonTrigeerfile), "ERROR_INFO") = 0 Then
                     StoreTriggerSettings(str_JsonTrigeerfile)
-                    If dontShowPoup Then
+                    If showSuccessPopup Then
                         ShowAlert("Scheduler configurations downloaded successfully.", "EvveVo TACC service", Infragistics.Win.DefaultableBoolean.Default, False)
                     End If
                 Else
@@ -270,8 +270,7 @@ Partial Friend Class clsProcess
             If issilent AndAlso NewUpdate = False Then
                 Dim msg As String = "Do you want to upload masters to EvveVo Alert now? " & vbCrLf & "[It may take some time If you have huge customer data]"
 
-                Dim tit As String = CommonVariable.AppTitle
-                Dim result As MsgBoxResult = MsgBox(msg, MsgBoxStyle.OkCancel, tit)
+                Dim result As MsgBoxResult = MsgBox(msg, MsgBoxStyle.OkCancel, CommonVariable.AppTitle)
 
                 If result = MsgBoxResult.Ok Then
                     ShowAlert("Uploading Masters to EvveVo Alert" & vbCrLf & "Please wait....", "EvveVo TACC service", Infragistics.Win.DefaultableBoolean.Default, False)

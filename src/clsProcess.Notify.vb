@@ -129,8 +129,8 @@ Partial Friend Class clsProcess
                     ' The reply must be a JSON array of objects. Each element is parsed again on
                     ' its own to read its fields.
                     gst = Newtonsoft.Json.JsonConvert.DeserializeObject(Of ArrayList)(Reply)
-                    For Each temp As Object In gst
-                        Dim jobj As Newtonsoft.Json.Linq.JToken = Newtonsoft.Json.Linq.JObject.Parse(temp.ToString)
+                    For Each entry As Object In gst
+                        Dim jobj As Newtonsoft.Json.Linq.JToken = Newtonsoft.Json.Linq.JObject.Parse(entry.ToString)
                         code = jobj.SelectToken("code")
                         [type] = jobj.SelectToken("type")
                         tin = jobj.SelectToken("tin")
@@ -167,7 +167,7 @@ Partial Friend Class clsProcess
                         lstItems.Add(params)
 
                         ' The stored procedure receives @COMPANYCODE only for DE.
-                        If PRODUCT_NAME.ToString.ToUpper = "DE" Then
+                        If PRODUCT_NAME.ToUpper = "DE" Then
                             params = New GSTCustomerDetails
                             params.Key = "@COMPANYCODE"
                             params.Value = ccode
@@ -243,7 +243,7 @@ Partial Friend Class clsProcess
         Dim rmins As Integer
         Dim mailOption As Integer
         Dim willmail As Boolean
-        Dim nt As String
+        Dim nowTime As String
         Dim dt As New DataTable
         Dim sql As String
         Dim ok As Boolean
@@ -252,7 +252,7 @@ Partial Friend Class clsProcess
         Dim empName As String = ""
         Try
 
-            nt = Format(Now, "HH:mm")
+            nowTime = Format(Now, "HH:mm")
             ' This is minutes since midnight, so 14:35 gives 875.
             rmins = CInt(Format(Now, "HH")) * 60 + CInt(Format(Now, "mm"))
 
@@ -294,7 +294,7 @@ Partial Friend Class clsProcess
 
                     ' The log row is written before the mail is queued. The schedule is therefore
                     ' marked done for today even when no e-mail address exists or queuing fails.
-                    SQLCONN.ExecuteQry("INSERT INTO TA_REP_scheduler_lOG(TRS_AS_ID,TRS_TIME,TRS_DATE,TRS_STATUS,TRS_DETAIL) VALUES(" & dt.Rows(i)("TRS_ID") & ",'" & nt & "', '" & Format(Now.Date(), "yyyy-MM-dd") & "' ,'P','' )", True, Nothing, 30000)
+                    SQLCONN.ExecuteQry("INSERT INTO TA_REP_scheduler_lOG(TRS_AS_ID,TRS_TIME,TRS_DATE,TRS_STATUS,TRS_DETAIL) VALUES(" & dt.Rows(i)("TRS_ID") & ",'" & nowTime & "', '" & Format(Now.Date(), "yyyy-MM-dd") & "' ,'P','' )", True, Nothing, 30000)
 
                     mailOption = 1
                     ok = False

@@ -15,7 +15,7 @@ Partial Friend Class clsProcess
         Dim IsDue As Boolean
         Dim LogID As Long
         Dim CurDate As String
-        Dim OP As String
+        Dim result As String
         Dim hasError As Integer
         Try
             CurDate = Format(Now, "HH:mm")
@@ -39,13 +39,13 @@ Partial Friend Class clsProcess
                     ' run.
                     LogID = SQLCONN.GetValueFromTbl("SELECT IDENT_CURRENT('TA_scheduler_lOG')", True, Nothing, 30)
                     If DT.Rows(I)("AS_ACD_ID") = 62 Then
-                        OP = TenderwiseSummary()
+                        result = TenderwiseSummary()
                     Else
-                        OP = ProductWiseSales(DT.Rows(I)("AS_DATE"), DT.Rows(I)("AS_PERFORM") & "")
+                        result = ProductWiseSales(DT.Rows(I)("AS_DATE"), DT.Rows(I)("AS_PERFORM") & "")
                     End If
-                    If InStr(UCase(OP), "ERROR_INFO") <> 0 Then
-                        SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_DETAIL = '" & Replace(Trim(Mid(OP, 1, 500)), "'", "''") & "' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
-                    ElseIf InStr(UCase(OP), "<STATUS>C</STATUS>") <> 0 Then
+                    If InStr(UCase(result), "ERROR_INFO") <> 0 Then
+                        SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_DETAIL = '" & Replace(Trim(Mid(result, 1, 500)), "'", "''") & "' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
+                    ElseIf InStr(UCase(result), "<STATUS>C</STATUS>") <> 0 Then
                         SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_STATUS = 'C' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
                     End If
                 Else
@@ -69,10 +69,7 @@ Partial Friend Class clsProcess
                              DT.Rows(I)("AS_ID") & ",'" & Replace(DT.Rows(I)("AS_time") & "", "'", "''") & "', '" & Format(Now.Date, "yyyy-MM-dd") & "' ,'P','' )", True, Nothing, 30000)
                         hasError = 1
                         LogID = SQLCONN.GetValueFromTbl("SELECT IDENT_CURRENT('TA_scheduler_lOG')", True, Nothing, 30)
-                        Dim success As Boolean = False
-                        success = CreateTrigger(LogID, DT.Rows(I)("AS_ACH_ID") & "", Val(DT.Rows(I)("AS_ACD_ID") & ""), DT.Rows(I)("AS_ID"))
-
-                        If success = True Then
+                        If CreateTrigger(LogID, DT.Rows(I)("AS_ACH_ID") & "", Val(DT.Rows(I)("AS_ACD_ID") & ""), DT.Rows(I)("AS_ID")) Then
                             SQLCONN.ExecuteQry("UPDATE TA_scheduler_lOG SET ASL_STATUS = 'C' WHERE ASL_ID = " & LogID, True, Nothing, 30000)
                         End If
                     End If

@@ -156,13 +156,13 @@ Partial Friend Class clsProcess
     ''' up_type is "FULL" or "PERIODIC". Any other value sends every row of each master query with
     ''' no timestamp filter.
     ''' </summary>
-    Public Sub UploadMasters(ByVal up_type As String, Optional ByVal dontshowpopup As Boolean = False)
+    Public Sub UploadMasters(ByVal up_type As String, Optional ByVal showSuccessPopup As Boolean = False)
         Dim LastTimeStamp As Double
         Dim split_col() As String
 
         Dim dt As New DataTable
         Dim qy_cols As String = ""
-        Dim col_order As String = ""
+        Dim slno_cond As String = ""
         Dim and_cond As String = ""
         Dim q_select As String
         Dim isSent As Boolean
@@ -199,7 +199,7 @@ Partial Friend Class clsProcess
             dt = SQLCONN.GetDataTable(q_select, Nothing)
             For i As Integer = 0 To dt.Rows.Count - 1
                 and_cond = ""
-                col_order = ""
+                slno_cond = ""
                 mastername = dt.Rows(i).Item("TML_CAPTION").ToString.ToLower
                 split_col = Split(dt.Rows(i)("TML_COLUMN_LIST"), "~~")
                 q_select = dt.Rows(i)("TML_COLUMN_QUERY")
@@ -211,7 +211,7 @@ Partial Friend Class clsProcess
                     If Not IsDBNull(dt.Rows(i)("TML_SLNO_COLUMNNAME")) And Not IsDBNull(dt.Rows(i)("TML_MAX_SLNO")) Then
                         ' Only serial numbers above the stored maximum are sent. Val turns a
                         ' non-numeric maximum into 0.
-                        col_order = " and " & dt.Rows(i)("TML_SLNO_COLUMNNAME") & ">" & Val(dt.Rows(i)("TML_MAX_SLNO")) & ""
+                        slno_cond = " and " & dt.Rows(i)("TML_SLNO_COLUMNNAME") & ">" & Val(dt.Rows(i)("TML_MAX_SLNO")) & ""
                     End If
                 End If
 
@@ -224,9 +224,9 @@ Partial Friend Class clsProcess
                     If up_type = "FULL" Then
                         ' " and " is chosen if "where" appears anywhere in the query, including in
                         ' a subquery.
-                        q_select = q_select & IIf(Not InStr(LCase(q_select), "where") = 0, " and ", "  where ") + dt.Rows(i)("TML_MASTER_NAME") + ".timestamp < = " & LastTimeStamp & and_cond & col_order
+                        q_select = q_select & IIf(Not InStr(LCase(q_select), "where") = 0, " and ", "  where ") + dt.Rows(i)("TML_MASTER_NAME") + ".timestamp < = " & LastTimeStamp & and_cond & slno_cond
                     ElseIf up_type = "PERIODIC" Then
-                        q_select = q_select & IIf(Not InStr(LCase(q_select), "where") = 0, " and ", "  where ") + dt.Rows(i)("TML_MASTER_NAME") + ".timestamp > " & LastTimeStamp & and_cond & col_order
+                        q_select = q_select & IIf(Not InStr(LCase(q_select), "where") = 0, " and ", "  where ") + dt.Rows(i)("TML_MASTER_NAME") + ".timestamp > " & LastTimeStamp & and_cond & slno_cond
                     End If
 
                 End If
@@ -243,10 +243,10 @@ Partial Friend Class clsProcess
                     wholerow += "<" & Trim(mastername) & ">"
                     For s As Integer = 0 To split_col.Length - 1
 
-                        If Not IsDBNull(newdt.Rows(j)(split_col(s).ToString)) Then
-                            wholerow += "<" & LCase(split_col(s).ToString) & ">" & XMlEncode(newdt.Rows(j)(split_col(s).ToString)) & "</" & LCase(split_col(s).ToString) & ">"
+                        If Not IsDBNull(newdt.Rows(j)(split_col(s))) Then
+                            wholerow += "<" & LCase(split_col(s)) & ">" & XMlEncode(newdt.Rows(j)(split_col(s))) & "</" & LCase(split_col(s)) & ">"
                         Else
-                            wholerow += "<" & LCase(split_col(s).ToString) & "></" & LCase(split_col(s).ToString) & ">"
+                            wholerow += "<" & LCase(split_col(s)) & "></" & LCase(split_col(s)) & ">"
                         End If
 
                     Next
@@ -295,8 +295,8 @@ Partial Friend Class clsProcess
             Next
             ''''################update timestamp###################
             SQLCONN.ExecuteQry("UPDATE TA_TIMPSTAMP_HDR SET TTH_LAST_TIMESTAMP = TTH_NEW_TIMESTAMP", True, Nothing, 30000)
-            ' The success alert appears only when dontshowpopup is True.
-            If dontshowpopup Then
+            ' The success alert appears only when showSuccessPopup is True.
+            If showSuccessPopup Then
                 ShowAlert("Masters uploaded to EvveVo Alert successfully", "EvveVo TACC service", Infragistics.Win.DefaultableBoolean.Default, False)
             End If
         Catch ex As Exception

@@ -251,26 +251,26 @@ Partial Friend Class clsProcess
     End Sub
 
     Public Sub PurgeNotificationTable()
-        Dim Prdnt As Object
+        Dim notifyCount As Object
         Try
             ' Rows whose apn_status is NULL match neither <>'P' nor ='P', so they are never
             ' counted, deleted or updated here.
-            Prdnt = SQLCONN.GetValueFromTbl("Select Count(apn_status) from alert_product_notify where apn_status<>'P'", True, Nothing, 30)
+            notifyCount = SQLCONN.GetValueFromTbl("Select Count(apn_status) from alert_product_notify where apn_status<>'P'", True, Nothing, 30)
             ' Once more than 1000 non-pending rows exist, all of them are deleted, not just the
             ' excess. The count comes from the main database only, but the same delete also runs
             ' on the Trac database.
-            If Prdnt > 1000 Then
+            If notifyCount > 1000 Then
                 SQLCONN.ExecuteQry("delete from alert_product_notify where apn_status<>'P' ", True, Nothing, 30000)
                 If IsDETracPresent Then
                     TRAN_SQLCONN.ExecuteQry("delete from alert_product_notify where apn_status<>'P' ", True, Nothing, 30000)
                 End If
 
             End If
-            Prdnt = SQLCONN.GetValueFromTbl("select Count(apn_status) from alert_product_notify where apn_status='P'", True, Nothing, 30)
+            notifyCount = SQLCONN.GetValueFromTbl("select Count(apn_status) from alert_product_notify where apn_status='P'", True, Nothing, 30)
             ' AndAlso means the prompt appears only when 50 or more rows are pending. Yes marks
             ' them 'F' with a delivery note instead of deleting them. No leaves them pending so
             ' they can still be sent.
-            If Prdnt >= 50 AndAlso MsgBox(" You have (" & Prdnt & ") pending SMSes are there to be sent. Do you want to delete it or send now." & vbCrLf & " [Press ""Yes"" to delete & ""No"" to send]", MsgBoxStyle.YesNo Or MsgBoxStyle.Information) = MsgBoxResult.Yes Then
+            If notifyCount >= 50 AndAlso MsgBox(" You have (" & notifyCount & ") pending SMSes are there to be sent. Do you want to delete it or send now." & vbCrLf & " [Press ""Yes"" to delete & ""No"" to send]", MsgBoxStyle.YesNo Or MsgBoxStyle.Information) = MsgBoxResult.Yes Then
                 SQLCONN.ExecuteQry("update alert_product_notify set apn_status='F',APN_DELIVERY_DESC='deleted by user' where apn_status='P' ", True, Nothing, 30000)
                 If IsDETracPresent Then
                     TRAN_SQLCONN.ExecuteQry("update alert_product_notify set apn_status='F',APN_DELIVERY_DESC='deleted by user' where apn_status='P' ", True, Nothing, 30000)
@@ -286,15 +286,15 @@ Partial Friend Class clsProcess
         Dim ServerPathFromfile As String = ""
         Try
             If System.IO.File.Exists(ServerPathFilePath) Then
-                Dim str As New System.IO.StreamReader(ServerPathFilePath)
-                While (str.Peek <> -1)
+                Dim reader As New System.IO.StreamReader(ServerPathFilePath)
+                While (reader.Peek <> -1)
                     ' Lines are joined with no separator, so a path split across lines becomes one
                     ' string. An empty file sets TAserverPath to an empty string, replacing the
                     ' value from the config file.
-                    ServerPathFromfile = ServerPathFromfile + str.ReadLine
+                    ServerPathFromfile = ServerPathFromfile + reader.ReadLine
                 End While
                 TAserverPath = ServerPathFromfile
-                str.Close()
+                reader.Close()
             Else
                 WriteErrorLog("File not exist", True, "clsProcess", "LoadServerPath", True, "")
             End If
