@@ -67,9 +67,9 @@ Public Class frmLogin
 
             Dim emailForm As New WindowsApplication1.frmEmail()
             emailForm.ShowDialog()
-            emailForm.Dispose()
             Me.Close()
             emailForm.Activate()
+            emailForm.Dispose()
             emailForm = Nothing
 
 
